@@ -8,6 +8,8 @@ Partial Public Class DFGE
     Private CKbyte As String
     Private cACK As String
     Private cNAK As String
+    Private cENQ As String
+    Private cCAN As String
 
     Private AspettoACKNAK As Boolean
     Private ChiusuraMax As Integer

@@ -562,10 +562,9 @@ Partial Public Class Main
                     cINIcontent = cINIcontent & "SN=" & Matricola & vbCrLf
                     cINIcontent = cINIcontent & "Campo=" & cCampo & vbCrLf
                     cINIcontent = cINIcontent & "Num=" & cNumIni
-                    ' Passing False overwrites the file, and WriteLine adds the final line break
-                    ' after Num=.
+                    ' Passing False overwrites the file, and the final vbCrLf closes Num=.
                     Using sw As New StreamWriter(CurrentFileINI, False)
-                        sw.WriteLine(cINIcontent)
+                        sw.Write(cINIcontent & vbCrLf)
                         sw.Close()
                     End Using
                 End If

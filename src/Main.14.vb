@@ -457,6 +457,8 @@ Partial Public Class Main
                                         If CDbl(Brossola(4)) = 1 And System.Convert.ToInt16(Brossola(9)) > 0 Then
                                             aPOS(indice - 24) = 1
                                         End If
+                                        If Brossola(4).Trim = "2" And Brossola(8).Trim = "0" Then PagamentoNRservizi = (indice - 23).ToString.Trim
+                                        If Brossola(4).Trim = "2" And Brossola(8).Trim = "2" Then PagamentoNRfatture = (indice - 23).ToString.Trim
 
                                     End If
                                 Case "1A"
@@ -553,7 +555,7 @@ ReadTimeoutReached:
                     textFileIni = textFileIni & "Campo=" & strCampo & vbCrLf
                     textFileIni = textFileIni & "Num=" & cNumIni
                     Using writer2 As New StreamWriter(NomeFileIni, False)
-                        writer2.WriteLine(textFileIni)
+                        writer2.Write(textFileIni & vbCrLf)
                         writer2.Close()
                     End Using
                 End If

@@ -1285,7 +1285,7 @@ Stampa_Annullata_per_timeout:
                 ScriviLog(9, "     Invio Comando di Annullo Scontrino '+/' per Errore comando SF20", "", 0)
             End If
             'chiusura forzata, e successivamente annullo dello scontrino
-            Dim ComandoInviato As Boolean = InviaUnoTCP("+/")
+            Dim ComandoInviato As Boolean = InviaUnoTCP_DCR("+/")
 
         ElseIf AnnullaPerTimeout Then
 
@@ -1293,7 +1293,7 @@ Stampa_Annullata_per_timeout:
                 ScriviLog(9, "     Invio Comando di Annullo Scontrino '+/' per Timeout su risposta a comando SF20", "", 0)
             End If
             'chiusura forzata, e successivamente annullo dello scontrino
-            Dim ComandoInviato As Boolean = InviaUnoTCP("+/")
+            Dim ComandoInviato As Boolean = InviaUnoTCP_DCR("+/")
             ' For a cancel on timeout, the receipt is saved to PathImportaAnnullato only when the
             ' cancel reply starts with "00".
             If ComandoInviato Then

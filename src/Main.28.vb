@@ -547,11 +547,11 @@ ErroreFisDoc:
                 Cicla = True
                 Dim ByteArray As Byte() = Nothing
                 Dim FirstPass As Boolean = True
-                ' One, two and three &H3D bytes, appended at the end of the read to bring the
-                ' length to a multiple of 4.
-                Dim bytes1 As Byte() = New Byte() {&H3D}
-                Dim bytes2 As Byte() = New Byte() {&H3D, &H3D}
-                Dim bytes3 As Byte() = New Byte() {&H3D, &H3D, &H3D}
+                ' One, two and three "=", appended to each Base64 chunk to bring its length to a
+                ' multiple of 4.
+                Dim bytes1 As String = "="
+                Dim bytes2 As String = "=="
+                Dim bytes3 As String = "==="
                 Dim DimPDFb64 As Long = 0
 
                 ' Leggo dalla stampante
@@ -559,24 +559,6 @@ ErroreFisDoc:
                 Do While Cicla = True
 
                     If BytesRicevuti >= TotaleBytes Then
-
-                        ' DimPDFb64 takes the decoded length, and the Select below appends &H3D
-                        ' bytes up to a multiple of 4. 10 bytes (remainder 2) get two more to make
-                        ' 12. 9 bytes (remainder 1) get three. 12 bytes stay as they are.
-                        DimPDFb64 = ByteArray.Length
-
-                        ' Il resto della divisione per 4
-                        ' dice quali byte aggiungere al buffer
-                        Select Case CInt(DimPDFb64 Mod 4)
-                            Case 0
-                                ' così com'è.
-                            Case 1
-                                ByteArray = ByteArray.Concat(bytes3).ToArray()
-                            Case 2
-                                ByteArray = ByteArray.Concat(bytes2).ToArray()
-                            Case 3
-                                ByteArray = ByteArray.Concat(bytes1).ToArray()
-                        End Select
 
                         Cicla = False
 
@@ -615,6 +597,21 @@ ErroreFisDoc:
                             ' as code 1.
                             ALzDematStr = ALzDematStr.Replace("-", "+")
                             ALzDematStr = ALzDematStr.Replace("_", "/")
+
+                            DimPDFb64 = ALzDematStr.Length
+
+                            ' Il resto della divisione per 4
+                            ' dice quali byte aggiungere al buffer
+                            Select Case CInt(DimPDFb64 Mod 4)
+                                Case 0
+                                    ' così com'è.
+                                Case 1
+                                    ALzDematStr = ALzDematStr & bytes3
+                                Case 2
+                                    ALzDematStr = ALzDematStr & bytes2
+                                Case 3
+                                    ALzDematStr = ALzDematStr & bytes1
+                            End Select
 
                             ' arrayOf binary data file....
                             Dim arrayOfData As Byte() = System.Convert.FromBase64String(ALzDematStr)

@@ -263,11 +263,12 @@ Partial Public Class Main
 
         If ModelloNewFW = True Then
             ' On new-firmware models, only a model name containing "DCR" (any case) gets this
-            ' warning. Execution then carries on to the normal Uso come ECR confirmation below.
+            ' warning and nothing more.
             If Modello.ToUpper.Contains("DCR") = True Then
                 If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\AVVISO.wav")
                 MsgBox("ATTENZIONE!! Funzione non utilizzabile su DCR RT!", vbCritical, "Avviso")
                 If BloccaAudio = False Then My.Computer.Audio.Stop()
+                Exit Sub
             Else
                 ' Other new-firmware models go to AvviaWEB and return. The queue is not paused and
                 ' the link stays open.

@@ -398,7 +398,7 @@ Partial Public Class Main
         ' Only a value of exactly 0 saves as Off; any other value saves as On.
         Dim InviaCAN_si_no As String = "On"
         If InviaCAN = 0 Then InviaCAN_si_no = "Off"
-        Dim sNomeStampante As String = "Norderio SKy"
+        Dim sNomeStampante As String = "Vela SKy"
         Dim Iniparg As String = ""
         Dim datiini As String = ""
         datiini = AppPath + "\bravoRix.ini"

@@ -458,13 +458,13 @@ CompilaRiga:
         statusByte = Convert.ToInt32(HW_sec, 16)
 
         If statusByte >= 128 Then FiscalInfo(5) = "ERRORE TAGLIERINA" Else FiscalInfo(5) = "OK"
-        statusByte = (statusByte - 128)
+        If statusByte >= 128 Then statusByte = (statusByte - 128)
         If statusByte >= 64 Then statusByte = (statusByte - 64)
         If statusByte >= 32 Then statusByte = (statusByte - 32)
         If statusByte >= 16 Then statusByte = (statusByte - 16)
         If statusByte >= 8 Then statusByte = (statusByte - 8)
         If statusByte >= 4 Then FiscalInfo(3) = "CARTA ESAURITA" : FiscalInfo(4) = "CHIUSO" Else FiscalInfo(3) = "OK" : FiscalInfo(4) = "CHIUSO"
-        statusByte = (statusByte - 4)
+        If statusByte >= 4 Then statusByte = (statusByte - 4)
         If statusByte >= 2 Then FiscalInfo(6) = "ERRORE FATALE" Else FiscalInfo(6) = "NESSUNO"
 
         FiscalInfo(15) = AppVersion

@@ -289,7 +289,7 @@ Partial Public Class Main
 
         RestartComunicazione = False
         If ModelloNewFW = False Then
-            TXlotteria.Show()
+            TXlotteria_G100.Show()
         Else
             TXlotteria_G100.Show()
         End If

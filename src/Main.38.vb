@@ -549,7 +549,7 @@ Partial Public Class Main
         Dim w As Integer = 0
 
         For w = 1 To 9
-            pos = casuale.Next(0, 35)
+            pos = casuale.Next(0, 36)
             result = result & chars.Substring(pos, 1)
         Next
 

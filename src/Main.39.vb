@@ -255,7 +255,7 @@ ErrScontrino:
             Dim sChar As Integer = 0
             Dim lun As Integer = 0
             For lun = 1 To 9
-                sChar = r.Next(0, 35)
+                sChar = r.Next(0, 36)
                 num = num & AlfaNum.Substring(sChar, 1)
             Next
             TextBox2.Text = num
@@ -606,24 +606,13 @@ ErrScontrino:
         Dim B_ARD() As Byte = Nothing
         Dim FirstBlock As Boolean = True
 
-        Dim UNO As Byte() = New Byte(0) {61}
-        Dim DUE As Byte() = New Byte(1) {61, 61}
-        Dim TRE As Byte() = New Byte(2) {61, 61, 61}
+        Dim UNO As String = "="
+        Dim DUE As String = "=="
+        Dim TRE As String = "==="
         Dim digit1 As Long = 0
 
         Do While ContinueRead
             If DimBuffer >= DimFile Then
-                digit1 = B_ARD.Length
-                Select Case digit1 Mod 4
-                    Case 0
-                    Case 1
-                        B_ARD = B_ARD.Concat(TRE).ToArray()
-                    Case 2
-                        B_ARD = B_ARD.Concat(DUE).ToArray()
-                    Case 3
-                        B_ARD = B_ARD.Concat(UNO).ToArray()
-                End Select
-
                 ContinueRead = False
             Else
                 Try
@@ -654,6 +643,17 @@ ErrScontrino:
                 ' mapped.
                 bStringa = bStringa.Replace("-", "+")
                 bStringa = bStringa.Replace("_", "/")
+
+                digit1 = bStringa.Length
+                Select Case digit1 Mod 4
+                    Case 0
+                    Case 1
+                        bStringa = bStringa & TRE
+                    Case 2
+                        bStringa = bStringa & DUE
+                    Case 3
+                        bStringa = bStringa & UNO
+                End Select
 
                 bBuffer = System.Convert.FromBase64String(bStringa)
 

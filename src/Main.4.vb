@@ -494,10 +494,10 @@ Partial Public Class Main
         sFileName1 = AppPath & "\BLOCCAAUDIO.ini"
         BloccaAudio = File.Exists(sFileName1)
         If BloccaAudio = False Then
-            Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "\ICONE\loudspeaker-003.png")
+            Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "/ICONE/loudspeaker-003.png")
             PictureBox5.Image = img
         Else
-            Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "\ICONE\loudspeaker-003_NO.png")
+            Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "/ICONE/loudspeaker-003_NO.png")
             PictureBox5.Image = img
         End If
     End Sub
@@ -511,11 +511,11 @@ Partial Public Class Main
         sFileName1 = AppPath & "\BLOCCAFUMETTO.ini"
         BloccaFumetto = File.Exists(sFileName1)
         If BloccaFumetto = False Then
-            Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "\ICONE\BalloonSi.png")
+            Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "/ICONE/BalloonSi.png")
             PictureBox44.Image = img
             FumettoAttivo = 1
         Else
-            Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "\ICONE\BalloonNo.png")
+            Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "/ICONE/BalloonNo.png")
             PictureBox44.Image = img
             FumettoAttivo = 0
         End If
@@ -532,7 +532,7 @@ Partial Public Class Main
         bFileEsisteAudio = File.Exists(sFileName1)
         If Not BloccaAudio Then
             BloccaAudio = True
-            Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "\ICONE\loudspeaker-003_NO.png")
+            Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "/ICONE/loudspeaker-003_NO.png")
             PictureBox5.Image = img
 
             ' The marker file is written only when absent and deleted only when present, so
@@ -546,7 +546,7 @@ Partial Public Class Main
             End If
         Else
             BloccaAudio = False
-            Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "\ICONE\loudspeaker-003.png")
+            Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "/ICONE/loudspeaker-003.png")
             PictureBox5.Image = img
 
             If bFileEsisteAudio Then File.Delete(sFileName1)
@@ -567,7 +567,7 @@ Partial Public Class Main
         bFileEsisteBalloon = File.Exists(sFileName1)
         If Not BloccaFumetto Then
             BloccaFumetto = True
-            Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "\ICONE\BalloonNo.png")
+            Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "/ICONE/BalloonNo.png")
             PictureBox44.Image = img
 
             If bFileEsisteBalloon = False Then
@@ -581,7 +581,7 @@ Partial Public Class Main
             StopDaiFumetto()
         Else
             BloccaFumetto = False
-            Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "\ICONE\BalloonSi.png")
+            Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "/ICONE/BalloonSi.png")
             PictureBox44.Image = img
 
             If bFileEsisteBalloon Then File.Delete(sFileName1)
@@ -603,7 +603,7 @@ Partial Public Class Main
         Label38.Text = "Versione FW: "
 
         ' imposta stato singoli flipper  
-        Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "\ICONE\tondo_rosso-003.png")
+        Dim img As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath & "/ICONE/tondo_rosso-003.png")
         ToolTip1.SetToolTip(PictureBox9, "STAMPANTE NON IN LINEA")
         PictureBox9.Image = img
 

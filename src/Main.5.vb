@@ -221,7 +221,7 @@ caricaparametri:
 
         'vediamo che formato abbia
         'verifichiamo formato file
-        Finput = Finput.ToUpper
+        Dim FinputCase As String = Finput : Finput = Finput.ToUpper
 
         'PORTA=1
         isPar = InStr(1, Finput, "PORTA", CompareMethod.Text)
@@ -374,7 +374,7 @@ caricaparametri:
         'SERVERDIR	c:\bravorix\cartella_stampa
         isPar = InStr(1, Finput, "SERVERDIR", CompareMethod.Text)
         If isPar = 0 Then GoTo errcaricapar
-        scritta = Finput.Substring(isPar - 1)
+        scritta = FinputCase.Substring(isPar - 1)
         isPar = InStr(1, scritta, vbCrLf)
         If isPar = 0 Then GoTo errcaricapar
         scritta = scritta.Substring(0, (isPar - 1))
@@ -1004,7 +1004,7 @@ caricaparametri:
         'CARTELLALOG
         isPar = InStr(1, Finput, "CARTELLALOG", CompareMethod.Text)
         If isPar = 0 Then GoTo errcaricapar
-        scritta = Finput.Substring(isPar - 1)
+        scritta = FinputCase.Substring(isPar - 1)
         isPar = InStr(1, scritta, vbCrLf)
         If isPar = 0 Then GoTo errcaricapar
         scritta = scritta.Substring(0, (isPar - 1))

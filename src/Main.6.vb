@@ -735,7 +735,7 @@ Esci:
 
         Module1.StampanteConnessa = False
 
-        Dim imgdaFile As System.Drawing.Image = System.Drawing.Image.FromFile(Module1.AppPath + "\ICONE\tondo_rosso-003.png")
+        Dim imgdaFile As System.Drawing.Image = System.Drawing.Image.FromFile(Module1.AppPath + "/ICONE/tondo_rosso-003.png")
         ToolTip1.SetToolTip(Me.PictureBox9, "STAMPANTE NON IN LINEA")
         Me.PictureBox9.Image = imgdaFile
 
@@ -766,7 +766,7 @@ Esci:
 
         Module1.StampanteConnessa = True
 
-        Dim imgdaFile As System.Drawing.Image = System.Drawing.Image.FromFile(Module1.AppPath + "\ICONE\tondo_verde-003.png")
+        Dim imgdaFile As System.Drawing.Image = System.Drawing.Image.FromFile(Module1.AppPath + "/ICONE/tondo_verde-003.png")
         ToolTip1.SetToolTip(Me.PictureBox9, "STAMPANTE IN LINEA")
         Me.PictureBox9.Image = imgdaFile
 

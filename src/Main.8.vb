@@ -565,6 +565,8 @@ Partial Public Class Main
                             If CDbl(RispRow(4)) = 1 And Convert.ToInt16(RispRow(9)) > 0 Then
                                 aPOS(iElab - 24) = 1
                             End If
+                            If RispRow(4).Trim = "2" And RispRow(8).Trim = "0" Then PagamentoNRservizi = (iElab - 23).ToString.Trim
+                            If RispRow(4).Trim = "2" And RispRow(8).Trim = "2" Then PagamentoNRfatture = (iElab - 23).ToString.Trim
                         End If
 
                     ElseIf cCoda = "1A" Then
@@ -697,10 +699,9 @@ proxElab:
                     cRisposta &= "Campo=" & cSigla & vbCrLf
                     cRisposta &= "Num=" & cNumIni
 
-                    ' False overwrites the file. WriteLine also adds a final line break after
-                    ' Num=.
+                    ' False overwrites the file. The final vbCrLf closes Num=.
                     Using writer As New StreamWriter(cCoda, False)
-                        writer.WriteLine(cRisposta)
+                        writer.Write(cRisposta & vbCrLf)
                         writer.Close()
                     End Using
                 End If

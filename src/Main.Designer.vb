@@ -510,7 +510,7 @@ Partial Class Main
         '
         'SerialPort1
         '
-        Me.SerialPort1.DiscardNull = True
+        If Type.GetType("Mono.Runtime") Is Nothing Then Me.SerialPort1.DiscardNull = True
         '
         'NotifyIcon1
         '
@@ -529,8 +529,8 @@ Partial Class Main
         'Panel102
         '
         Me.Panel102.BackColor = System.Drawing.Color.White
-        Me.Panel102.Controls.Add(Me.Panel210)
         Me.Panel102.Controls.Add(Me.Panel4)
+        Me.Panel102.Controls.Add(Me.Panel210)
         Me.Panel102.Controls.Add(Me.Panel217)
         Me.Panel102.Controls.Add(Me.Panel240)
         Me.Panel102.Location = New System.Drawing.Point(229, 61)

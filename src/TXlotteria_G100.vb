@@ -948,14 +948,15 @@ Fine:
 
         DataGridView1.Rows.Clear()
 
-        ' ListBox1–5 are kept in step with the grid: every row shown appends one item to each
+        ' ListBox1–6 are kept in step with the grid: every row shown appends one item to each
         ' list, so a grid row index is also an index into each list. Button1_Click and
-        ' Button6_Click rely on this.
+        ' Button6_Click rely on this. ListBox6 holds the file's position within its closure.
         ListBox1.Items.Clear()
         ListBox2.Items.Clear()
         ListBox3.Items.Clear()
         ListBox4.Items.Clear()
         ListBox5.Items.Clear()
+        ListBox6.Items.Clear()
 
         Label5.Text = ""
         NumProgrLot = 0
@@ -1144,6 +1145,7 @@ Fine:
                         End If
 
                     End If
+                    If ListBox6.Items.Count < ListBox1.Items.Count Then ListBox6.Items.Add(1)
                 End If
 
                 ' Reads the extra lines of the same closure. NumCH still holds the closure number
@@ -1280,6 +1282,7 @@ Fine:
                                 End If
 
                             End If
+                            If ListBox6.Items.Count < ListBox1.Items.Count Then ListBox6.Items.Add(NumTxLot + 1)
                         End If
 
                     Next
@@ -2085,7 +2088,7 @@ ErroreRicerca:
             DataGridView1.Focus()
             Exit Sub
         Else
-            ' This row index is used directly into ListBox1–5, which were filled in the same order
+            ' This row index is used directly into ListBox1–6, which were filled in the same order
             ' as the grid rows.
             Dim el As Integer = DataGridView1.CurrentRow.Index
             If el < 0 Then
@@ -2105,18 +2108,16 @@ ErroreRicerca:
                 chiusuraRX = ChRX.ToString.Trim
             End If
 
-            Dim DataLotteria As String = ListBox2.Items(el).ToString.Trim
+            Dim DataLotteria As String = DataGridView1.Item(1, el).Value.ToString.Trim
             Dim ChisFiscale As String = ""
-            ' Only text in dd/mm/yyyy form (10 characters) is converted to yyyy-mm-dd:
-            ' "15/01/2024" gives "2024-01-15". Otherwise ChisFiscale stays empty and the file name
-            ' has no date.
+            ' The grid holds the date as dd/mm/yyyy: "15/01/2024" gives "2024-01-15".
             If DataLotteria.Length = 10 Then
 
                 ChisFiscale = DataLotteria.Substring(6, 4) & "-" & DataLotteria.Substring(3, 2) & "-" & DataLotteria.Substring(0, 2)
             End If
 
             Dim segno As String = ListBox3.Items(el).ToString.Trim
-            Dim DataTx As String = ListBox4.Items(el).ToString.Trim
+            Dim DataTx As String = DataGridView1.Item(3, el).Value.ToString.Trim
             Dim DataFiscale As String = ""
             ' Same conversion for the transmission date, which is used in the name of the reply
             ' file.
@@ -2161,20 +2162,9 @@ ErroreRicerca:
                 FileBase64(index) = ""
                 ListaFile(index) = ""
             Next
-            Dim NumLottR As Integer = 1
+            ' NumLottR is the file's position among all files of its closure, whatever the filter.
+            Dim NumLottR As Integer = ListBox6.Items(el)
             Dim TipoAzzeramento As String = ""
-            ' NumLottR is this row's position among earlier rows with the same closure number,
-            ' counting only rows shown by the active filter. The third listed row for closure 150
-            ' gives 3.
-            If el > 0 Then
-                For index = 0 To el - 1
-                    Dim chiusuraLista As String = ListBox1.Items(index).ToString.Trim
-                    If chiusuraLista = chiusuraRX Then
-                        NumLottR += 1
-                    End If
-                Next
-
-            End If
 
             ' The letter follows the state flag as in the search ("0" S, "1" P, "2" X) and the
             ' number is NumLottR padded to two digits, for example "S03". It must equal the tag

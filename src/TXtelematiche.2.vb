@@ -8,7 +8,7 @@ Partial Public Class TXtelematiche
     ''' using the send function CommType selects. Results fill the grid and lists through the status
     ''' filter chosen in RadioButton3 to RadioButton6.
     ''' </summary>
-    Private Sub Button3_Click(sender As Object, e As EventArgs)
+    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
         ' Play returns at once in background mode. The Stop after each modal MsgBox cuts the sound
         ' when the box is dismissed.
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
@@ -345,11 +345,9 @@ Partial Public Class TXtelematiche
                                 If DataTemp.Length = 5 Then
                                     DataTemp = "0" & DataTemp
                                 End If
-                                ' YYMMDD is rearranged to day/month/20YY, so 240315 becomes
-                                ' "15/03/2024". CDate reads this string with the current culture,
-                                ' so the day-first order parses as meant only under a culture that
-                                ' puts the day first.
-                                DataConv = CDate(DataTemp.Substring(4, 2) & "/" & DataTemp.Substring(2, 2) & "/20" & DataTemp.Substring(0, 2))
+                                ' YYMMDD is rearranged to 20YY-MM-DD, so 240315 becomes
+                                ' "2024-03-15", which CDate reads the same under every culture.
+                                DataConv = CDate("20" & DataTemp.Substring(0, 2) & "-" & DataTemp.Substring(2, 2) & "-" & DataTemp.Substring(4, 2))
                                 DataSommata = DateAdd(DateInterval.Day, 1, DataConv)
                                 dataini = Convert.ToInt64((DataSommata.Year).ToString.Trim.Substring(2, 2) & (DataSommata.Month).ToString.Trim.PadLeft(2, "0") & (DataSommata.Day).ToString.Trim.PadLeft(2, "0"))
                             End If

@@ -15,7 +15,7 @@ Partial Public Class TXtelematiche
     ''' XML\&lt;Matricola&gt;. The older firmware returns everything in one buffer; the new firmware
     ''' returns numbered Base64 chunks.
     ''' </summary>
-    Private Sub Button1_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click
 
         If BloccaAudio = False Then
 
@@ -753,11 +753,15 @@ Partial Public Class TXtelematiche
 
         InvioDoc = False
 
-        ' Only CommType 3 and 4 send here. Any other value leaves InvioDoc False, which reports a
+        ' CommType 2, 3 and 4 send here. Any other value leaves InvioDoc False, which reports a
         ' failed request.
         If CommType = 3 Then
 
             InvioDoc = InviaSingleTCP(ComandoDoc)
+
+        ElseIf CommType = 2 Then
+
+            InvioDoc = InviaSingleUDP(ComandoDoc)
 
         ElseIf CommType = 4 Then
 
@@ -890,6 +894,10 @@ Partial Public Class TXtelematiche
                     If CommType = 3 Then
 
                         InvioDoc = InviaSingleTCP(SequenzaDaInviare)
+
+                    ElseIf CommType = 2 Then
+
+                        InvioDoc = InviaSingleUDP(SequenzaDaInviare)
 
                     ElseIf CommType = 4 Then
 

@@ -721,7 +721,7 @@ fineinvio:
     ''' reading rows therefore leaves the target file untouched.
     ''' </summary>
     Private Sub Button4_Click(ByVal sender As System.Object, _
-    ByVal e As System.EventArgs)
+    ByVal e As System.EventArgs) Handles Button4.Click
         '****************************************************************************************
         '* Evento: Export Azzeramenti Fiscali in formato CSV dal registro
         ' Eseguo il salvataggio degli Azzeramenti Fiscali su file .csv.

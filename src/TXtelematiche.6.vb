@@ -15,7 +15,7 @@ Partial Public Class TXtelematiche
     ''' the matching document is cut out of the sales XML. With newer firmware it is fetched by
     ''' number in Base64 chunks. Both paths save the file, run TXcurl.bat and wait for input.xml.
     ''' </summary>
-    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
 
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath() & "\audio\click.wav")
         TastoSeloTX = 4
@@ -424,10 +424,12 @@ Partial Public Class TXtelematiche
         Dim ValoreRecord As String = ""
         Dim Posizione As Integer
 
-        ' Only CommType 3 and 4 send anything. With any other value EsitoComando stays False and
-        ' the failure message is shown.
+        ' CommType 2, 3 and 4 send. With any other value EsitoComando stays False and the failure
+        ' message is shown.
         If CommType = 3 Then
             EsitoComando = InviaSingleTCP(Comando)
+        ElseIf CommType = 2 Then
+            EsitoComando = InviaSingleUDP(Comando)
         ElseIf CommType = 4 Then
             EsitoComando = InviaSingleTCP_DCR(Comando)
         End If
@@ -487,6 +489,8 @@ Partial Public Class TXtelematiche
                 Do While Continua
                     If CommType = 3 Then
                         EsitoComando = InviaSingleTCP(Comando)
+                    ElseIf CommType = 2 Then
+                        EsitoComando = InviaSingleUDP(Comando)
                     ElseIf CommType = 4 Then
                         EsitoComando = InviaSingleTCP_DCR(Comando)
                     End If

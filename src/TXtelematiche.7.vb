@@ -20,7 +20,7 @@ Partial Public Class TXtelematiche
 
 #End Region
 
-    Private Sub PictureBox2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox2.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         Close()
     End Sub
@@ -28,7 +28,7 @@ Partial Public Class TXtelematiche
     ''' Marks the selected fiscal closure as exported on the printer, only after the list is
     ''' non-empty, the row's status and date pass checks, and the user confirms twice.
     ''' </summary>
-    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         ' Value 3 highlights this button through SettaColoreTastiTX; each early exit below resets
         ' it to 0.
@@ -176,11 +176,11 @@ Partial Public Class TXtelematiche
         MsgBox(StrMsg, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Errore")
         If BloccaAudio = False Then My.Computer.Audio.Stop()
     End Sub
-    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         Close()
     End Sub
-    Private Sub PictureBox4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox4.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         DocuSele = 8
         SeleDocumento = 1

@@ -60,7 +60,7 @@ Partial Public Class Tecnico
         SettaColoreTastiTec()
     End Sub
 
-    Private Sub Button413_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button413_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button413.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         ChiudiPannelliTec()
         TastoSeloTec = 13
@@ -118,7 +118,7 @@ Partial Public Class Tecnico
         End If
     End Sub
 
-    Private Sub Button411_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button411_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button411.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
 
         ' CommType 1 is the link served by InviaUnoRS232; the update is offered only for types 2,
@@ -306,7 +306,7 @@ Partial Public Class Tecnico
         Timer2.Enabled = True
     End Sub
 
-    Private Sub PictureBox4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox4.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         DocuSele = 3
         SeleDocumento = 1

@@ -837,9 +837,9 @@ Partial Public Class Tecnico
             Label41.Text = "LOTTERIA - Sconto a Pagare"
 
             ' The 122 is split between the 5/1 line (100) and the 5/11 SP line (22).
+            ListBox1.Items.Add("I/12345678/0/")
             ListBox1.Items.Add("3/S/Prodotto ""A""//1/122/4/22///0/")
             ListBox1.Items.Add("U/")
-            ListBox1.Items.Add("I/12345678/0/")
             ListBox1.Items.Add("5/1/100////PC//")
             ListBox1.Items.Add("5/11/22////SP/SP/")
 

@@ -553,7 +553,7 @@ Partial Public Class Tecnico
                 Exit Sub
             End If
             If RepAccompagnato = True Then
-                ListBox1.Items(7) = "5/" & PamN & "/22////SP/SP/"
+                ListBox1.Items(6) = "5/" & PamN & "/22////SP/SP/"
                 Scrittura = True
             End If
 
@@ -1044,8 +1044,8 @@ Partial Public Class Tecnico
                 Exit Sub
             End If
             If RepAccompagnato = True Then
-                ' The whole 300 goes on this NR/SF line at item 9. Case 6 writes no cash line.
-                ListBox1.Items(9) = "5/" & PamN & "/300////NR/SF/"
+                ' The whole 300 goes on this NR/SF line at item 6. Case 6 writes no cash line.
+                ListBox1.Items(6) = "5/" & PamN & "/300////NR/SF/"
                 Scrittura = True
             End If
 

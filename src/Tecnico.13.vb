@@ -233,7 +233,7 @@ FineLettura:
         Call SettaColoreTastiTec()
 
         'Controllo FW
-        Dim fw As String = ""
+        Dim fw As String = VersioneFW
         Dim StartPos As Integer = 0
         Dim fwNum As Integer = 0
         Dim Fl_Block As Boolean = False

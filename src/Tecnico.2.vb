@@ -130,7 +130,7 @@ Partial Public Class Tecnico
             GroupBox11.Left = 150
             GroupBox1.Left = 146
         End If
-        GroupBox11.Visible = True
+        GroupBox11.Visible = Not Module1.ModelloNewFW
 
         ' These are the ASCII ACK (6), NAK (21), ENQ (5) and CAN (24) control codes. Each is kept
         ' as a character and as a byte, so the text and byte paths use the same values.

@@ -752,14 +752,14 @@ Partial Public Class Tecnico
 #End Region
 
 
-    Private Sub PictureBox2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox2.Click
         ' My.Computer.Audio.Play plays in the background by default, so Close runs without waiting
         ' for the click to finish.
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         Close()
     End Sub
 
-    Private Sub Button414_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button414_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button414.Click
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         Close()
     End Sub
@@ -768,7 +768,7 @@ Partial Public Class Tecnico
     ''' Sends a model-specific service command with repeat-press protection. The other service
     ''' buttons below follow the same pattern and differ only in the command strings.
     ''' </summary>
-    Private Sub Button91_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button91_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button91.Click
         ' This guard comes before the sound and the lock, so an ignored press makes no click.
         If LockKey Then Exit Sub
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
@@ -812,7 +812,7 @@ Partial Public Class Tecnico
         Timer2.Enabled = True
     End Sub
 
-    Private Sub Button90_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button90_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button90.Click
         If LockKey Then Exit Sub
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         LockKey = True
@@ -846,7 +846,7 @@ Partial Public Class Tecnico
         Timer2.Enabled = True
     End Sub
 
-    Private Sub Button112_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button112_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button112.Click
         If LockKey Then Exit Sub
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         LockKey = True
@@ -880,7 +880,7 @@ Partial Public Class Tecnico
         Timer2.Enabled = True
     End Sub
 
-    Private Sub Button102_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button102_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button102.Click
         If LockKey Then Exit Sub
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         LockKey = True
@@ -913,7 +913,7 @@ Partial Public Class Tecnico
         Timer2.Enabled = True
     End Sub
 
-    Private Sub Button101_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button101_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button101.Click
         If LockKey Then Exit Sub
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         LockKey = True

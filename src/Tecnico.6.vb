@@ -696,8 +696,8 @@ frCategorie:
                         GoTo ErroreConfigurazione
                     Else
                         cc = cc.Substring(0, (posizion - 1)).Trim
-                        If cc.Length > 11 Then
-                            cc = cc.Substring(11)
+                        If cc.Length > TxtIntestazioni(x).Length Then
+                            cc = cc.Substring(TxtIntestazioni(x).Length)
                             posizion = InStr(1, cc, ";", CompareMethod.Text)
                             If posizion = 0 Then
                                 GoTo ErroreConfigurazione

@@ -9,7 +9,7 @@ Partial Public Class Tecnico
     Dim VediSoloScontrini As Boolean
     Dim FTPpresente As Boolean
 
-    Private Sub Button403_Click(sender As Object, e As EventArgs)
+    Private Sub Button403_Click(sender As Object, e As EventArgs) Handles Button403.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         ChiudiPannelliTec()
         TastoSeloTec = 3
@@ -218,7 +218,7 @@ Partial Public Class Tecnico
         Panel307.Enabled = True
     End Sub
 
-    Private Sub Button404_Click(sender As Object, e As EventArgs)
+    Private Sub Button404_Click(sender As Object, e As EventArgs) Handles Button404.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         If LockKey = True Then Exit Sub
 
@@ -299,7 +299,7 @@ Partial Public Class Tecnico
         Timer2.Enabled = True
     End Sub
 
-    Private Sub Button405_Click(sender As Object, e As EventArgs)
+    Private Sub Button405_Click(sender As Object, e As EventArgs) Handles Button405.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         If LockKey = True Then Exit Sub
 
@@ -341,7 +341,7 @@ Partial Public Class Tecnico
     End Sub
 
 
-    Private Sub Button406_Click(sender As Object, e As EventArgs)
+    Private Sub Button406_Click(sender As Object, e As EventArgs) Handles Button406.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         If LockKey = True Then Exit Sub
 

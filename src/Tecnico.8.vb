@@ -31,7 +31,7 @@ Partial Public Class Tecnico
     ''' This sends the two display lines "7/0/1/" and "7/0/2/" one after the other over the link
     ''' chosen by CommType (1 to 4).
     ''' </summary>
-    Private Sub Button407_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button407_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button407.Click
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath + "\audio\click.wav")
 
         ' The click sound plays before this test, so it is heard even while locked.
@@ -163,7 +163,7 @@ Partial Public Class Tecnico
     ''' This reads the printer time with "t/", then sets it with "T/Ris/hhmmss/". Paper-out, open
     ''' cover and disconnected display pause for the user and then retry the current step.
     ''' </summary>
-    Private Sub Button408_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button408_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button408.Click
 
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath + "\audio\click.wav")
 
@@ -537,7 +537,7 @@ yesallinea:
     ''' This reads the last invoice number and time with "X/" and shows them in Panel303. It is not
     ''' offered on ModelloNewFW printers.
     ''' </summary>
-    Private Sub Button409_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button409_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button409.Click
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath + "\audio\click.wav")
 
         ' This check comes before LockKey, so the firmware message appears even while another

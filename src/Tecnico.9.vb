@@ -149,7 +149,7 @@ Partial Public Class Tecnico
 
     End Sub
 
-    Private Sub Button410_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button410_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button410.Click
         'btnInviaComando'
         If BloccaAudio = False Then
             My.Computer.Audio.Play(AppPath & "\audio\click.wav")
@@ -479,6 +479,7 @@ Partial Public Class Tecnico
                         Me.Cursor = Cursors.WaitCursor
                         i = i - 1
                     End If
+                    If Codice = "1A" Or Codice = cPaperEnd Or Codice = cSpoOpen Or Codice = cDispNok Then Continue For
                     ' DammiPostaction fills PostActionError, which the abort message below shows
                     ' in lower case.
                     DammiPostaction(Codice)
@@ -516,7 +517,7 @@ Partial Public Class Tecnico
 
     End Sub
 
-    Private Sub Button412_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button412_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button412.Click
         'btnImpostaTecnico
         If BloccaAudio = False Then
             My.Computer.Audio.Play(AppPath & "\audio\click.wav")

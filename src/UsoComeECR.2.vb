@@ -705,7 +705,7 @@ Partial Public Class UsoComeECR
     ''' Each click flips Tastieragenerica and shows the matching panel, and the button text changes
     ''' with it. This handler does not look at LockKey.
     ''' </summary>
-    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         ChiudiPannelliECR(0)
         ' Button7 sets TastoSeloECR to 7 before SettaColoreTastiECR runs, so the colours follow
@@ -729,7 +729,7 @@ Partial Public Class UsoComeECR
     ''' Asks for confirmation and then sends the daily-closing command over the connection chosen by
     ''' CommType.
     ''' </summary>
-    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         ' The click sound plays before the LockKey test, so a click that is ignored still makes a
         ' sound.
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
@@ -790,7 +790,7 @@ Partial Public Class UsoComeECR
     ''' <summary>
     ''' Same sequence as Button4, but it sends the sales-totals command.
     ''' </summary>
-    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         If LockKey = True Then
             Exit Sub

@@ -14,7 +14,7 @@ Partial Public Class UsoComeECR
     ''' one, the controls supply the original document data, and the resulting commands are built
     ''' into Comm and sent to the fiscal printer one at a time, stopping at the first failure.
     ''' </summary>
-    Private Sub Button19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button19.Click
         ' When BloccaAudio is False, every dialog has Play before its MsgBox and Stop after it, so
         ' the sound runs while the modal box is open and ends when it is dismissed.
         If BloccaAudio = False Then : My.Computer.Audio.Play(AppPath & "\audio\click.wav") : End If
@@ -52,9 +52,9 @@ Partial Public Class UsoComeECR
             Dim RepartoIVA5 As String = ""
             Dim RepartoIVA10 As String = ""
             Dim RepartoIVA22 As String = ""
-            ' Eight slots. Slot 0 always holds the opening header, and the following commands fill
+            ' Nine slots. Slot 0 always holds the opening header, and the following commands fill
             ' slots from NumCom = 1 upward; the send loop skips slots left empty.
-            Dim Comm(7) As String
+            Dim Comm(8) As String
             Dim j As Integer = 0
             Dim NumCom As Integer = 1
             Dim Punto As Integer = 0
@@ -399,7 +399,7 @@ Partial Public Class UsoComeECR
 
                 ' Comm was declared without values, so its elements are Nothing. Setting them to
                 ' "" lets the send loop test Length on slots that stay unused.
-                For j = 0 To 7
+                For j = 0 To 8
                     Comm(j) = ""
                 Next
 
@@ -510,7 +510,7 @@ Partial Public Class UsoComeECR
 
                 ' Slots are sent in index order, so the header always goes first and the closing
                 ' payment last.
-                For j = 0 To 7
+                For j = 0 To 8
 
                     Invio = Comm(j)
                     If Invio.Length > 0 Then
@@ -558,7 +558,7 @@ Partial Public Class UsoComeECR
                                 If BloccaAudio = False Then : My.Computer.Audio.Stop() : End If
                                 j = j - 1
                             End If
-                            If Ritorno = cPaperEnd Then
+                            If Ritorno = cDispNok Then
                                 Me.Cursor = System.Windows.Forms.Cursors.Default
                                 If BloccaAudio = False Then : My.Computer.Audio.Play(AppPath & "\audio\AVVISO.wav") : End If
                                 MsgBox("ATTENZIONE!! Display disconnesso. Connettere il display e premere OK per riprovare!", MsgBoxStyle.Exclamation, "Avviso")
@@ -649,8 +649,8 @@ Partial Public Class UsoComeECR
                     Exit Sub
                 End If
 
-                ' In this branch the serial is taken as typed, so it may be empty.
-                Matricola = TextBox6.Text.Trim
+                ' In this branch the sale is local, so the serial of this printer is used.
+                Matricola = Module1.Matricola
 
                 CodLotteria = TextBox17.Text.Trim
 
@@ -1025,7 +1025,7 @@ Partial Public Class UsoComeECR
                             If BloccaAudio = False Then : My.Computer.Audio.Stop() : End If
                             j = j - 1
                         End If
-                        If Ritorno = cPaperEnd Then
+                        If Ritorno = cDispNok Then
                             Me.Cursor = System.Windows.Forms.Cursors.Default
                             If BloccaAudio = False Then : My.Computer.Audio.Play(AppPath & "\audio\AVVISO.wav") : End If
                             MsgBox("ATTENZIONE!! Display disconnesso. Connettere il display e premere OK per riprovare!", MsgBoxStyle.Exclamation, "Avviso")

@@ -9,7 +9,7 @@ Partial Public Class UsoComeECR
     ''' Assigns the void function to the PLU price key. Reads setting 29 and writes 48 only if the
     ''' current value differs.
     ''' </summary>
-    Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         ' The click sound plays before this check, so a click during a running exchange is still
         ' heard but does nothing else.
@@ -118,7 +118,7 @@ ERR000:
     ''' Assigns the goods-return function to the invoice key. Reads setting 4 and writes 45 only if
     ''' the current value differs. Parsing and exits follow Button9_Click.
     ''' </summary>
-    Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button8.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         If LockKey = True Then Exit Sub
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\RICHIESTA CONFERMA.wav")
@@ -213,7 +213,7 @@ ERR000:
     ''' Restores the invoice and PLU price keys by writing 58 to setting 29 and 47 to setting 4.
     ''' Only setting 29 is read.
     ''' </summary>
-    Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         If LockKey = True Then Exit Sub
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\RICHIESTA CONFERMA.wav")
@@ -331,7 +331,7 @@ ERR000:
     ''' Assigns the goods-return function to the goods-return key. Reads with "B/25/" and writes 45
     ''' to setting 25 only if the current value differs.
     ''' </summary>
-    Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button12.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         If LockKey = True Then Exit Sub
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\RICHIESTA CONFERMA.wav")
@@ -428,7 +428,7 @@ ERR000:
     ''' Assigns the void function to the void key. Reads with "B/17/" and writes 48 to setting 17
     ''' only if the current value differs.
     ''' </summary>
-    Private Sub Button13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button13.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         If LockKey = True Then Exit Sub
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\RICHIESTA CONFERMA.wav")
@@ -524,187 +524,187 @@ ERR000:
     ''' these clicks are not blocked during a programming exchange. Codes 10, 11, 15 and 7 are each
     ''' sent by two different images.
     ''' </summary>
-    Private Sub PictureBox119_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox119_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox119.Click
         InviaTasto(")/10/1/")
     End Sub
-    Private Sub PictureBox120_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox120_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox120.Click
         InviaTasto(")/9/1/")
     End Sub
-    Private Sub PictureBox121_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox121_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox121.Click
         InviaTasto(")/8/1/")
     End Sub
-    Private Sub PictureBox112_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox112_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox112.Click
         InviaTasto(")/42/1/")
     End Sub
-    Private Sub PictureBox113_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox113_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox113.Click
         InviaTasto(")/41/1/")
     End Sub
-    Private Sub PictureBox114_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox114_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox114.Click
         InviaTasto(")/40/1/")
     End Sub
-    Private Sub PictureBox105_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox105_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox105.Click
         InviaTasto(")/74/1/")
     End Sub
-    Private Sub PictureBox106_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox106_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox106.Click
         InviaTasto(")/73/1/")
     End Sub
-    Private Sub PictureBox107_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox107_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox107.Click
         InviaTasto(")/72/1/")
     End Sub
-    Private Sub PictureBox98_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox98_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox98.Click
         InviaTasto(")/106/1/")
     End Sub
-    Private Sub PictureBox99_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox99_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox99.Click
         InviaTasto(")/105/1/")
     End Sub
-    Private Sub PictureBox100_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox100_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox100.Click
         InviaTasto(")/104/1/")
     End Sub
     ''' <summary>
     ''' Same code as PictureBox33.
     ''' </summary>
-    Private Sub PictureBox90_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox90_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox90.Click
         InviaTasto(")/15/1/")
     End Sub
     ''' <summary>
     ''' This code is sent as ")/138/" without the trailing "1/" that the other images carry.
     ''' </summary>
-    Private Sub PictureBox91_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox91_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox91.Click
         InviaTasto(")/138/")
     End Sub
-    Private Sub PictureBox92_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox92_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox92.Click
         InviaTasto(")/137/1/")
     End Sub
-    Private Sub PictureBox93_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox93_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox93.Click
         InviaTasto(")/136/1/")
     End Sub
-    Private Sub PictureBox95_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox95_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox95.Click
         InviaTasto(")/134/1/")
     End Sub
-    Private Sub PictureBox96_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox96_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox96.Click
         InviaTasto(")/142/1/")
     End Sub
-    Private Sub PictureBox97_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox97_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox97.Click
         InviaTasto(")/107/1/")
     End Sub
-    Private Sub PictureBox104_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox104_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox104.Click
         InviaTasto(")/75/1/")
     End Sub
-    Private Sub PictureBox111_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox111_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox111.Click
         InviaTasto(")/43/1/")
     End Sub
     ''' <summary>
     ''' Same code as PictureBox37.
     ''' </summary>
-    Private Sub PictureBox118_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox118_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox118.Click
         InviaTasto(")/11/1/")
     End Sub
-    Private Sub PictureBox102_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox102_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox102.Click
         InviaTasto(")/102/1/")
     End Sub
-    Private Sub PictureBox109_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox109_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox109.Click
         InviaTasto(")/70/1/")
     End Sub
-    Private Sub PictureBox116_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox116_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox116.Click
         InviaTasto(")/38/1/")
     End Sub
-    Private Sub PictureBox123_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox123_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox123.Click
         InviaTasto(")/6/1/")
     End Sub
-    Private Sub PictureBox103_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox103_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox103.Click
         InviaTasto(")/110/1/")
     End Sub
-    Private Sub PictureBox110_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox110_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox110.Click
         InviaTasto(")/78/1/")
     End Sub
-    Private Sub PictureBox117_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox117_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox117.Click
         InviaTasto(")/46/1/")
     End Sub
     ''' <summary>
     ''' Same code as PictureBox21.
     ''' </summary>
-    Private Sub PictureBox122_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox122_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox122.Click
         InviaTasto(")/7/1/")
     End Sub
-    Private Sub PictureBox115_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox115_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox115.Click
         InviaTasto(")/39/1/")
     End Sub
-    Private Sub PictureBox108_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox108_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox108.Click
         InviaTasto(")/71/1/")
     End Sub
-    Private Sub PictureBox101_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox101_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox101.Click
         InviaTasto(")/103/1/")
     End Sub
-    Private Sub PictureBox94_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox94_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox94.Click
         InviaTasto(")/135/1/")
     End Sub
-    Private Sub PictureBox43_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox43_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox43.Click
         InviaTasto(")/1/1/")
     End Sub
-    Private Sub PictureBox42_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox42_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox42.Click
         InviaTasto(")/2/1/")
     End Sub
-    Private Sub PictureBox41_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox41_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox41.Click
         InviaTasto(")/3/1/")
     End Sub
-    Private Sub PictureBox40_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox40_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox40.Click
         InviaTasto(")/4/1/")
     End Sub
     ''' <summary>
     ''' Same code as PictureBox119.
     ''' </summary>
-    Private Sub PictureBox39_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox39_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox39.Click
         InviaTasto(")/10/1/")
     End Sub
-    Private Sub PictureBox38_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox38_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox38.Click
         InviaTasto(")/5/1/")
     End Sub
-    Private Sub PictureBox37_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox37_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox37.Click
         InviaTasto(")/11/1/")
     End Sub
-    Private Sub PictureBox36_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox36_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox36.Click
         InviaTasto(")/12/1/")
     End Sub
-    Private Sub PictureBox35_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox35_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox35.Click
         InviaTasto(")/13/1/")
     End Sub
-    Private Sub PictureBox34_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox34_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox34.Click
         InviaTasto(")/14/1/")
     End Sub
-    Private Sub PictureBox33_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox33_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox33.Click
         InviaTasto(")/15/1/")
     End Sub
-    Private Sub PictureBox32_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox32_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox32.Click
         InviaTasto(")/19/1/")
     End Sub
-    Private Sub PictureBox31_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox31_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox31.Click
         InviaTasto(")/16/1/")
     End Sub
-    Private Sub PictureBox14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox14.Click
         InviaTasto(")/17/1/")
     End Sub
-    Private Sub PictureBox15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox15.Click
         InviaTasto(")/18/1/")
     End Sub
-    Private Sub PictureBox16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox16.Click
         InviaTasto(")/24/1/")
     End Sub
-    Private Sub PictureBox17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox17.Click
         InviaTasto(")/29/1/")
     End Sub
-    Private Sub PictureBox18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox18.Click
         InviaTasto(")/20/1/")
     End Sub
-    Private Sub PictureBox19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox19.Click
         InviaTasto(")/21/1/")
     End Sub
-    Private Sub PictureBox20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox20.Click
         InviaTasto(")/22/1/")
     End Sub
-    Private Sub PictureBox21_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox21_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox21.Click
         InviaTasto(")/23/1/")
     End Sub
-    Private Sub PictureBox22_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox22_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox22.Click
         InviaTasto(")/7/1/")
     End Sub
 End Class

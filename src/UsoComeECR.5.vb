@@ -30,201 +30,201 @@ Partial Public Class UsoComeECR
     ''' "/0/" or only the number are sent exactly as written, with no further formatting on this
     ''' screen.
     ''' </summary>
-    Private Sub PictureBox23_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox23_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox23.Click
         InviaTasto(")/9/1/")
     End Sub
 
 
-    Private Sub PictureBox24_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox24_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox24.Click
         InviaTasto(")/25/1/")
     End Sub
 
 
-    Private Sub PictureBox25_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox25_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox25.Click
         InviaTasto(")/26/1/")
     End Sub
 
-    Private Sub PictureBox26_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox26_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox26.Click
         InviaTasto(")/27/1/")
     End Sub
 
-    Private Sub PictureBox27_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox27_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox27.Click
         InviaTasto(")/28/1/")
     End Sub
 
-    Private Sub PictureBox28_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox28_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox28.Click
         InviaTasto(")/6/1/")
     End Sub
 
-    Private Sub PictureBox29_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox29_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox29.Click
         InviaTasto(")/8/1/")
     End Sub
 
-    Private Sub PictureBox30_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox30_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox30.Click
         InviaTasto(")/30/1/")
     End Sub
 
-    Private Sub PictureBox48_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox48_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox48.Click
         InviaTasto(")/15/")
     End Sub
 
-    Private Sub PictureBox49_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox49_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox49.Click
         InviaTasto(")/8/")
     End Sub
 
-    Private Sub PictureBox50_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox50_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox50.Click
         InviaTasto(")/12/")
     End Sub
 
-    Private Sub PictureBox51_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox51_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox51.Click
         InviaTasto(")/9/")
     End Sub
 
-    Private Sub PictureBox52_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox52_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox52.Click
         InviaTasto(")/13/")
     End Sub
 
-    Private Sub PictureBox53_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox53_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox53.Click
         InviaTasto(")/10/")
     End Sub
 
-    Private Sub PictureBox54_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox54_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox54.Click
         InviaTasto(")/6/")
     End Sub
 
-    Private Sub PictureBox55_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox55_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox55.Click
         InviaTasto(")/7/")
     End Sub
 
-    Private Sub PictureBox56_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox56_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox56.Click
         InviaTasto(")/78/")
     End Sub
 
-    Private Sub PictureBox57_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox57_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox57.Click
         InviaTasto(")/72/")
     End Sub
 
-    Private Sub PictureBox58_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox58_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox58.Click
         InviaTasto(")/76/")
     End Sub
 
-    Private Sub PictureBox59_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox59_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox59.Click
         InviaTasto(")/73/")
     End Sub
 
-    Private Sub PictureBox60_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox60_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox60.Click
         InviaTasto(")/77/")
     End Sub
 
-    Private Sub PictureBox61_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox61_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox61.Click
         InviaTasto(")/74/")
     End Sub
 
-    Private Sub PictureBox62_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox62_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox62.Click
         InviaTasto(")/70/")
     End Sub
 
-    Private Sub PictureBox63_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox63_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox63.Click
         InviaTasto(")/71/")
     End Sub
 
-    Private Sub PictureBox64_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox64_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox64.Click
         InviaTasto(")/110/")
     End Sub
 
-    Private Sub PictureBox65_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox65_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox65.Click
         InviaTasto(")/104/")
     End Sub
 
-    Private Sub PictureBox66_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox66_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox66.Click
         InviaTasto(")/108/")
     End Sub
 
-    Private Sub PictureBox67_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox67_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox67.Click
         InviaTasto(")/105/")
     End Sub
 
-    Private Sub PictureBox68_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox68_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox68.Click
         InviaTasto(")/109/")
     End Sub
 
-    Private Sub PictureBox69_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox69_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox69.Click
         InviaTasto(")/106/")
     End Sub
 
-    Private Sub PictureBox70_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox70_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox70.Click
         InviaTasto(")/102/")
     End Sub
 
-    Private Sub PictureBox71_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox71_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox71.Click
         InviaTasto(")/103/")
     End Sub
 
-    Private Sub PictureBox72_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox72_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox72.Click
         InviaTasto(")/142/")
     End Sub
 
-    Private Sub PictureBox73_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox73_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox73.Click
         InviaTasto(")/136/")
     End Sub
 
-    Private Sub PictureBox74_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox74_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox74.Click
         InviaTasto(")/140/")
     End Sub
 
-    Private Sub PictureBox75_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox75_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox75.Click
         InviaTasto(")/137/")
     End Sub
 
-    Private Sub PictureBox76_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox76_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox76.Click
         InviaTasto(")/141/")
     End Sub
 
-    Private Sub PictureBox77_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox77_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox77.Click
         InviaTasto(")/138/")
     End Sub
 
-    Private Sub PictureBox78_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox78_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox78.Click
         InviaTasto(")/134/")
     End Sub
 
-    Private Sub PictureBox79_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox79_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox79.Click
         InviaTasto(")/135/")
     End Sub
 
-    Private Sub PictureBox80_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox80_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox80.Click
         InviaTasto(")/46/")
     End Sub
 
-    Private Sub PictureBox81_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox81_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox81.Click
         InviaTasto(")/40/")
     End Sub
 
-    Private Sub PictureBox82_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox82_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox82.Click
         InviaTasto(")/44/")
     End Sub
 
-    Private Sub PictureBox83_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox83_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox83.Click
         InviaTasto(")/41/")
     End Sub
 
-    Private Sub PictureBox84_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox84_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox84.Click
         InviaTasto(")/45/")
     End Sub
 
-    Private Sub PictureBox85_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox85_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox85.Click
         InviaTasto(")/42/")
     End Sub
 
-    Private Sub PictureBox86_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox86_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox86.Click
         InviaTasto(")/39/")
     End Sub
 
-    Private Sub Button33_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button33_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button33.Click
         InviaTasto(")/29/0/")
     End Sub
 
-    Private Sub Button34_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button34_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button34.Click
         ' This is a two-way split: AURA gets its own code, and every other model, including
         ' unknown ones, gets the second code.
         If Modello.ToUpper.Contains("AURA") Then
@@ -234,19 +234,19 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button35_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button35_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button35.Click
         InviaTasto(")/131/0/")
     End Sub
 
-    Private Sub Button36_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button36_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button36.Click
         InviaTasto(")/60/0/")
     End Sub
 
-    Private Sub Button37_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button37_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button37.Click
         InviaTasto(")/53/0/")
     End Sub
 
-    Private Sub Button38_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button38_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button38.Click
         ' The model is matched by substring on the upper-cased name, in this order: HELIOS or
         ' EDOPLUS, then HYDRA, then AURA. A name that contains two of these gets the first match.
         ' A name that contains none sends nothing and plays no click, because InviaTasto is never
@@ -260,7 +260,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button51_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button51_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button51.Click
         If Modello.ToUpper.Contains("AURA") Then
             InviaTasto(")/11/")
         Else
@@ -268,23 +268,23 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button74_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button74_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button74.Click
         InviaTasto(")/65/0/")
     End Sub
 
-    Private Sub Button75_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button75_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button75.Click
         InviaTasto(")/7/0/")
     End Sub
 
-    Private Sub Button76_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button76_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button76.Click
         InviaTasto(")/78/0/")
     End Sub
 
-    Private Sub Button58_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button58_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button58.Click
         InviaTasto(")/7/0/")
     End Sub
 
-    Private Sub Button39_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button39_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button39.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/72/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -294,7 +294,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button40_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button40_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button40.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/76/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -304,7 +304,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button41_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button41_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button41.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/73/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -314,7 +314,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button44_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button44_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button44.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/104/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -324,7 +324,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button43_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button43_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button43.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/108/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -334,7 +334,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button42_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button42_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button42.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/105/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -344,7 +344,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button52_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button52_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button52.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/77/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -354,16 +354,16 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button53_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button53_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button53.Click
         ' Unlike the other keys, this string has no leading ")/" and is sent exactly as written.
         InviaTasto("6/1/")
     End Sub
 
-    Private Sub Button54_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button54_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button54.Click
         InviaTasto(")/120/0/")
     End Sub
 
-    Private Sub Button26_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button26_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button26.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/9/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -373,15 +373,15 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button29_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button29_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button29.Click
         InviaTasto(")/117/0/")
     End Sub
 
-    Private Sub Button30_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button30_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button30.Click
         InviaTasto(")/114/0/")
     End Sub
 
-    Private Sub Button27_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button27_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button27.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/7/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -391,7 +391,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button31_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button31_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button31.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/44/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -401,7 +401,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button32_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button32_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button32.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/41/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -411,7 +411,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button28_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button28_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button28.Click
         If Modello.ToUpper.Contains("AURA") Then
             InviaTasto(")/6/")
         Else
@@ -419,7 +419,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button72_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button72_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button72.Click
         If Modello.ToUpper.Contains("AURA") Then
             InviaTasto(")/138/")
         Else
@@ -427,7 +427,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button69_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button69_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button69.Click
         If Modello.ToUpper.Contains("AURA") Then
             InviaTasto(")/14/0/")
         Else
@@ -435,7 +435,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button73_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button73_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button73.Click
         If Modello.ToUpper.Contains("AURA") Then
             InviaTasto(")/137/")
         Else
@@ -443,11 +443,11 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button70_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button70_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button70.Click
         InviaTasto(")/51/0/")
     End Sub
 
-    Private Sub Button48_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button48_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button48.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/41/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -457,7 +457,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button47_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button47_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button47.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/136/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -467,7 +467,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button46_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button46_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button46.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/140/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -477,7 +477,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button45_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button45_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button45.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/137/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -487,7 +487,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button50_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button50_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button50.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/40/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -497,7 +497,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button49_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button49_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button49.Click
         If Modello.ToUpper.Contains("AURA") Then
             InviaTasto(")/9/")
         Else
@@ -505,7 +505,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button55_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button55_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button55.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/109/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -515,15 +515,15 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button61_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button61_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button61.Click
         InviaTasto(")/26/0/")
     End Sub
 
-    Private Sub Button59_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button59_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button59.Click
         InviaTasto(")/9/0/")
     End Sub
 
-    Private Sub Button56_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button56_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button56.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/141/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -533,16 +533,16 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button62_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button62_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button62.Click
         InviaTasto(")/11/0/")
     End Sub
 
 
-    Private Sub Button60_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button60_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button60.Click
         InviaTasto(")/1/0/")
     End Sub
 
-    Private Sub Button57_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button57_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button57.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/45/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -552,7 +552,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button64_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button64_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button64.Click
         If Modello.ToUpper.Contains("AURA") Then
             InviaTasto(")/135/")
         Else
@@ -560,7 +560,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub Button63_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button63_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button63.Click
         If Modello.ToUpper.Contains("HELIOS") Or Modello.ToUpper.Contains("EDOPLUS") Then
             InviaTasto(")/39/")
         ElseIf Modello.ToUpper.Contains("HYDRA") Then
@@ -607,19 +607,19 @@ Partial Public Class UsoComeECR
     End Sub
 
 
-    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
         ' The click is played before Close. Because playback is in the background, the form closes
         ' without waiting for the sound.
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         Close()
     End Sub
 
-    Private Sub PictureBox2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox2.Click
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         Close()
     End Sub
 
-    Private Sub PictureBox4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub PictureBox4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox4.Click
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         ' Both values are set before Show, so they are already in place when Documentazione
         ' appears. This form is hidden rather than closed, so the same instance and its field
@@ -662,7 +662,7 @@ Partial Public Class UsoComeECR
     End Sub
 
 
-    Private Sub TextBox5_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox5_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox5.TextChanged
         If linit = True Then Exit Sub
         Dim str As String = TextBox5.Text.Trim
         CheckNum(str)
@@ -675,7 +675,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub TextBox4_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox4_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox4.TextChanged
         If linit = True Then Exit Sub
         Dim str As String = TextBox4.Text.Trim
         CheckNum(str)
@@ -685,7 +685,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub TextBox9_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox9_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox9.TextChanged
         If linit = True Then Exit Sub
         Dim str As String = TextBox9.Text.Trim
         CheckNum(str)
@@ -695,7 +695,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub TextBox10_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox10_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox10.TextChanged
         If linit = True Then Exit Sub
         Dim str As String = TextBox10.Text.Trim
         CheckNum(str)
@@ -705,7 +705,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub TextBox11_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox11_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox11.TextChanged
         If linit = True Then Exit Sub
         Dim str As String = TextBox11.Text.Trim
         CheckNum(str)
@@ -715,7 +715,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub TextBox12_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox12_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox12.TextChanged
         If linit = True Then Exit Sub
         Dim str As String = TextBox12.Text.Trim
         CheckNum(str)
@@ -725,7 +725,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub TextBox13_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox13_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox13.TextChanged
         If linit = True Then Exit Sub
         Dim str As String = TextBox13.Text.Trim
         CheckNum(str)
@@ -782,7 +782,7 @@ Partial Public Class UsoComeECR
     ''' TextBox16, 15, 14, 7 and 8 use CheckNum1 and accept a decimal comma. The fields handled
     ''' above use CheckNum, which accepts digits only.
     ''' </summary>
-    Private Sub TextBox16_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox16_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox16.TextChanged
         If linit = True Then Exit Sub
         Dim str As String = TextBox16.Text.Trim
         CheckNum1(str)
@@ -792,7 +792,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub TextBox15_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox15_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox15.TextChanged
         If linit = True Then Exit Sub
         Dim str As String = TextBox15.Text.Trim
         CheckNum1(str)
@@ -802,7 +802,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub TextBox14_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox14_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox14.TextChanged
         If linit = True Then Exit Sub
         Dim str As String = TextBox14.Text.Trim
         CheckNum1(str)
@@ -812,7 +812,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub TextBox7_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox7_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox7.TextChanged
         If linit = True Then Exit Sub
         Dim str As String = TextBox7.Text.Trim
         CheckNum1(str)
@@ -822,7 +822,7 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub TextBox8_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox8_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox8.TextChanged
         If linit = True Then Exit Sub
         Dim str As String = TextBox8.Text.Trim
         CheckNum1(str)
@@ -832,58 +832,58 @@ Partial Public Class UsoComeECR
         End If
     End Sub
 
-    Private Sub TextBox5_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TextBox5_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox5.KeyPress
         ' Enter moves focus through a fixed order: TextBox5, 4, 6, 16, 9, 15, 10, 14, 11, 7, 12,
         ' 8, 13, then Button19. Adding or removing a field means updating the neighbour that
         ' points to it, or the chain breaks.
         If e.KeyChar = ChrW(13) Then TextBox4.Focus()
     End Sub
 
-    Private Sub TextBox4_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TextBox4_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox4.KeyPress
         If e.KeyChar = ChrW(13) Then TextBox6.Focus()
     End Sub
 
-    Private Sub TextBox6_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TextBox6_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox6.KeyPress
         If e.KeyChar = ChrW(13) Then TextBox16.Focus()
     End Sub
 
-    Private Sub TextBox16_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TextBox16_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox16.KeyPress
         If e.KeyChar = ChrW(13) Then TextBox9.Focus()
     End Sub
 
-    Private Sub TextBox9_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TextBox9_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox9.KeyPress
         If e.KeyChar = ChrW(13) Then TextBox15.Focus()
     End Sub
 
-    Private Sub TextBox15_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TextBox15_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox15.KeyPress
         If e.KeyChar = ChrW(13) Then TextBox10.Focus()
     End Sub
 
-    Private Sub TextBox10_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TextBox10_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox10.KeyPress
         If e.KeyChar = ChrW(13) Then TextBox14.Focus()
     End Sub
 
-    Private Sub TextBox14_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TextBox14_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox14.KeyPress
         If e.KeyChar = ChrW(13) Then TextBox11.Focus()
     End Sub
 
-    Private Sub TextBox11_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TextBox11_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox11.KeyPress
         If e.KeyChar = ChrW(13) Then TextBox7.Focus()
     End Sub
 
-    Private Sub TextBox7_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TextBox7_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox7.KeyPress
         If e.KeyChar = ChrW(13) Then TextBox12.Focus()
     End Sub
 
-    Private Sub TextBox12_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TextBox12_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox12.KeyPress
         If e.KeyChar = ChrW(13) Then TextBox8.Focus()
     End Sub
 
-    Private Sub TextBox8_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TextBox8_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox8.KeyPress
         If e.KeyChar = ChrW(13) Then TextBox13.Focus()
     End Sub
 
-    Private Sub TextBox13_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TextBox13_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBox13.KeyPress
         ' The chain ends on Button19, so Enter here only moves focus. It does not press the
         ' button.
         If e.KeyChar = ChrW(13) Then Button19.Focus()

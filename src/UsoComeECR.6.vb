@@ -21,7 +21,7 @@ Partial Public Class UsoComeECR
     ''' <summary>
     ''' Opens the lottery code panel only if the printer firmware is recent enough for its model.
     ''' </summary>
-    Private Sub Button20_Click(sender As Object, e As EventArgs) 'LOTTERIA DEGLI SCONTRINI
+    Private Sub Button20_Click(sender As Object, e As EventArgs) Handles Button20.Click 'LOTTERIA DEGLI SCONTRINI
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         ' The click sound plays even when keys are locked.
         If LockKey Then Exit Sub
@@ -94,7 +94,7 @@ Partial Public Class UsoComeECR
         TextBox1.Focus()
     End Sub
 
-    Private Sub TextBox2_TextChanged(sender As Object, e As EventArgs)
+    Private Sub TextBox2_TextChanged(sender As Object, e As EventArgs) Handles TextBox2.TextChanged
         If linit Then Exit Sub
 
         Dim StrAppo As String = TextBox2.Text.Trim
@@ -105,7 +105,7 @@ Partial Public Class UsoComeECR
             TextBox2.Focus()
         End If
     End Sub
-    Private Sub TextBox3_TextChanged(sender As Object, e As EventArgs)
+    Private Sub TextBox3_TextChanged(sender As Object, e As EventArgs) Handles TextBox3.TextChanged
         If linit Then Exit Sub
 
         Dim StrAppo As String = TextBox3.Text.Trim
@@ -115,7 +115,7 @@ Partial Public Class UsoComeECR
             TextBox3.Focus()
         End If
     End Sub
-    Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox1.CheckedChanged
         If linit Then Exit Sub
         ' linit stops the checkbox and text handlers from re-entering while Enabled and focus
         ' change.
@@ -127,7 +127,7 @@ Partial Public Class UsoComeECR
         End If
         linit = False
     End Sub
-    Private Sub CheckBox2_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub CheckBox2_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox2.CheckedChanged
         If linit Then Exit Sub
         linit = True
         TextBox3.Enabled = False
@@ -138,7 +138,7 @@ Partial Public Class UsoComeECR
         linit = False
     End Sub
 
-    Private Sub Button18_Click(sender As Object, e As EventArgs)
+    Private Sub Button18_Click(sender As Object, e As EventArgs) Handles Button18.Click
 
         ChiudiPannelliECR(1)
         TastoSeloECR = 0

@@ -281,6 +281,7 @@ Partial Public Class UsoComeECR
         Dim ComandoTX As String
         Dim b() As Byte
 
+        If CommType = 4 Then Return InviaUnoTCP_DCR(cCom)
         If Not (ServizioTCPattivo) Then
             ApriTCPIP()
 

@@ -1,0 +1,26 @@
+#!/bin/bash
+# Builds the program, the stand-in printer and the tests, then runs the tests under Mono in Xvfb.
+set -euo pipefail
+cd "$(dirname "$0")"
+# Windows's processor key, read by Main's CheckCURL: Mono keeps HKLM in /etc/mono/registry.
+K=/etc/mono/registry/LocalMachine/hardware/description/system/centralprocessor/0
+[ -f $K/values.xml ] || { mkdir -p $K; echo '<values><value name="Identifier" type="string">Intel64 Family 6</value></values>' > $K/values.xml; }
+dotnet build stubs/StampanteRT -v q -nologo
+dotnet build tests -v q -nologo
+OUT=tests/bin/Debug/net48
+# The runner sits beside the exe, so that My.Application.Info.DirectoryPath (AppPath) is the test folder.
+cp -r ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/. $OUT/
+cp stubs/TXcurl/TXcurl.bat $OUT/ 2>/dev/null && chmod +x $OUT/TXcurl.bat || true
+if [ -z "${DISPLAY:-}" ]; then
+  Xvfb :97 -screen 0 1280x1024x24 >/dev/null 2>&1 & XV=$!; trap 'kill $XV' EXIT; export DISPLAY=:97; sleep 1
+fi
+set +e
+MONO_IOMAP=all mono $OUT/xunit.console.exe $OUT/telreRio.Tests.dll -parallel none -noshadow -xml $OUT/risultati.xml
+RC=$?
+set -e
+python3 - "$OUT/risultati.xml" <<'PY' || true
+import sys, xml.etree.ElementTree as E
+a = E.parse(sys.argv[1]).getroot().find('assembly')
+print(f"{int(a.get('passed'))} passed, {int(a.get('failed'))+int(a.get('errors', 0))} failed, {a.get('skipped')} skipped")
+PY
+exit $RC
