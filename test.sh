@@ -14,9 +14,12 @@ cp stubs/TXcurl/TXcurl.bat $OUT/ 2>/dev/null && chmod +x $OUT/TXcurl.bat || true
 if [ -z "${DISPLAY:-}" ]; then
   Xvfb :97 -screen 0 1280x1024x24 >/dev/null 2>&1 & XV=$!; trap 'kill $XV' EXIT; export DISPLAY=:97; sleep 1
 fi
+# A stand-in printer left by an earlier run would hold the tests' port.
+pkill -f "StampanteRT.exe --porta ${TEST_PORTA:-9201}" || true
 set +e
-MONO_IOMAP=all mono $OUT/xunit.console.exe $OUT/telreRio.Tests.dll -parallel none -noshadow -xml $OUT/risultati.xml
+MONO_IOMAP=all mono $OUT/xunit.console.exe $OUT/telreRio.Tests.dll -parallel none -noshadow -xml $OUT/risultati.xml "$@"
 RC=$?
+pkill -f "StampanteRT.exe --porta ${TEST_PORTA:-9201}"
 set -e
 python3 - "$OUT/risultati.xml" <<'PY' || true
 import sys, xml.etree.ElementTree as E

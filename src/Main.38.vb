@@ -516,9 +516,9 @@ Partial Public Class Main
             Exit Sub
         End If
 
-        ' Button6 and Button8 are hidden while this panel is in use.
-        Button6.Visible = False
-        Button8.Visible = False
+        ' Button6 and Button8 (mail) are shown with this panel.
+        Button6.Visible = True
+        Button8.Visible = True
 
         Dim MetodoBo As Integer = 0
 

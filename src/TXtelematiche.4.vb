@@ -313,11 +313,10 @@ Partial Public Class TXtelematiche
             If CommType = 2 Then
 
                 ' The same session progressive is sent as both ends of the range, so exactly one
-                ' record is requested. Only CommType 2 (UDP) and 3 (TCP) are handled; any other
-                ' value leaves SiRiceveFileXML False and takes the error path.
+                ' record is requested. CommType 2 uses UDP, every other value TCP.
                 SiRiceveFileXML = InviaLeggiXMLUDP("1/98/4/" & ProgrAzzSessione & "/" & ProgrAzzSessione & "/0/")
 
-            ElseIf CommType = 3 Then
+            Else
 
                 SiRiceveFileXML = InviaLeggiXMLTCP("1/98/4/" & ProgrAzzSessione & "/" & ProgrAzzSessione & "/0/")
 

@@ -113,7 +113,7 @@ Partial Public Class Tecnico
             ' Image.FromFile throws if the file is missing. By that point the list and labels are
             ' already filled, and the buttons set below stay disabled and hidden. The same
             ' ordering holds in every case, and the picture is read from disk on each call.
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es1.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es1.png")
             PictureBox14.Image = immagine_caricata
             ' Most cases use this 175 × 322 box at Left 483, ending at 658. Cases 4 and 5 widen it
             ' to 248 at Left 418, ending at 666, and raise the height to 335.
@@ -162,7 +162,7 @@ Partial Public Class Tecnico
             Label40.Visible = True
             Label42.Visible = True
 
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es2.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es2.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 322
             PictureBox14.Width = 175
@@ -214,7 +214,7 @@ Partial Public Class Tecnico
             ' Only this case shows two pictures, one per receipt, so both boxes are narrowed to
             ' 125. The first spans 388 to 513 and the second 546 to 671, leaving a 33 pixel gap
             ' between them.
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es2bis.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es2bis.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 322
             PictureBox14.Width = 125
@@ -223,7 +223,7 @@ Partial Public Class Tecnico
             PictureBox14.Enabled = True
             PictureBox14.Visible = True
 
-            Dim immagine_caricata2 As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es2bis2.png")
+            Dim immagine_caricata2 As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es2bis2.png")
             PictureBox15.Image = immagine_caricata2
             PictureBox15.Height = 322
             PictureBox15.Width = 125
@@ -277,7 +277,7 @@ Partial Public Class Tecnico
             Label43.Visible = True
             Label44.Visible = True
 
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es3.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es3.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 335
             PictureBox14.Width = 248
@@ -328,7 +328,7 @@ Partial Public Class Tecnico
             Label43.Visible = True
             Label44.Visible = True
 
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es4.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es4.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 335
             PictureBox14.Width = 248
@@ -370,7 +370,7 @@ Partial Public Class Tecnico
             Label47.Visible = True
             Label40.Visible = True
 
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es5.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es5.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 322
             PictureBox14.Width = 175
@@ -417,7 +417,7 @@ Partial Public Class Tecnico
             Label40.Visible = True
             Label42.Visible = True
 
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es6.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es6.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 322
             PictureBox14.Width = 175
@@ -464,7 +464,7 @@ Partial Public Class Tecnico
             Label40.Visible = True
             Label42.Visible = True
 
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es7.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es7.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 322
             PictureBox14.Width = 175
@@ -509,7 +509,7 @@ Partial Public Class Tecnico
             Label47.Visible = True
             Label40.Visible = True
 
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es8.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es8.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 322
             PictureBox14.Width = 175
@@ -551,7 +551,7 @@ Partial Public Class Tecnico
             Label47.Visible = True
             Label40.Visible = True
 
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es9.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es9.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 322
             PictureBox14.Width = 175
@@ -584,7 +584,7 @@ Partial Public Class Tecnico
             Label50.Visible = True
             Label49.Visible = True
 
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es14.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es14.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 322
             PictureBox14.Width = 175
@@ -622,7 +622,7 @@ Partial Public Class Tecnico
             Label49.Visible = True
             Label48.Visible = True
 
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es15.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es15.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 322
             PictureBox14.Width = 175
@@ -657,7 +657,7 @@ Partial Public Class Tecnico
             Label50.Visible = True
             Label49.Visible = True
 
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es16.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es16.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 322
             PictureBox14.Width = 175
@@ -692,7 +692,7 @@ Partial Public Class Tecnico
             Label50.Visible = True
             Label49.Visible = True
 
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es17.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es17.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 322
             PictureBox14.Width = 175
@@ -725,7 +725,7 @@ Partial Public Class Tecnico
             Label50.Visible = True
             Label49.Visible = True
 
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es18.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es18.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 322
             PictureBox14.Width = 175
@@ -776,7 +776,7 @@ Partial Public Class Tecnico
             Label43.Visible = True
             Label44.Visible = True
 
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es20.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es20.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 322
             PictureBox14.Width = 175
@@ -818,7 +818,7 @@ Partial Public Class Tecnico
             Label47.Visible = True
             Label40.Visible = True
 
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es22.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es22.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 322
             PictureBox14.Width = 175
@@ -855,7 +855,7 @@ Partial Public Class Tecnico
             Label49.Visible = True
             Label48.Visible = True
 
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es23.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es23.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 322
             PictureBox14.Width = 175
@@ -896,7 +896,7 @@ Partial Public Class Tecnico
             Label48.Visible = True
             Label47.Visible = True
 
-            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "\ICONE\Es24.png")
+            Dim immagine_caricata As System.Drawing.Image = System.Drawing.Image.FromFile(AppPath + "/ICONE/Es24.png")
             PictureBox14.Image = immagine_caricata
             PictureBox14.Height = 322
             PictureBox14.Width = 175

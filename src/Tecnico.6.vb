@@ -3043,7 +3043,7 @@ InviaBarLin:
                     file_path = FilePathConfigurazioni + "\" + "BMP0" + (NR_Bitmap + 1).ToString.Trim + ".BMP"
                     Dim file_per_dim As System.Drawing.Image
 
-                    file_per_dim = System.Drawing.Image.FromFile(file_path)
+                    file_per_dim = System.Drawing.Image.FromFile(file_path.Replace("\", "/"))
                     larghezza = file_per_dim.Width
                     altezza = file_per_dim.Height
                     impres = file_per_dim.HorizontalResolution

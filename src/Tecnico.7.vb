@@ -544,6 +544,8 @@ Partial Public Class Tecnico
                 aPagamTipo(i) = Tipopgt
                 aPagamTipoDett(i) = TipopgtDet
                 aPagamDesc(i) = Pagat
+                If Tipopgt = "NR" And TipopgtDet = "SE" Then PagamentoNRservizi = (i + 1).ToString.Trim
+                If Tipopgt = "NR" And TipopgtDet = "SF" Then PagamentoNRfatture = (i + 1).ToString.Trim
             Next
 
             ReDim Dati5B(13)

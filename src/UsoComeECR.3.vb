@@ -150,11 +150,11 @@ Partial Public Class UsoComeECR
                                 TextBox2.Focus()
                                 Exit Sub
                             Else
-                                ' The number is parsed from the raw text with the current culture,
-                                ' before the comma is swapped for a dot, while the dot form is
-                                ' what goes to the printer. Zero is refused the same way as an
+                                ' The number is parsed from the raw text with the Italian decimal
+                                ' comma, before the comma is swapped for a dot, while the dot form
+                                ' is what goes to the printer. Zero is refused the same way as an
                                 ' empty field.
-                                PrezzoRiscServizinum = Convert.ToDouble(PrezzoRiscServizi)
+                                PrezzoRiscServizinum = Convert.ToDouble(PrezzoRiscServizi, New Globalization.CultureInfo("it-IT"))
 
                                 If PrezzoRiscServizinum = 0 Then
                                     If BloccaAudio = False Then : My.Computer.Audio.Play(AppPath & "\audio\AVVISO.wav") : End If
@@ -195,7 +195,7 @@ Partial Public Class UsoComeECR
                                 TextBox3.Focus()
                                 Exit Sub
                             Else
-                                PrezzoRiscFatturenum = Convert.ToDouble(PrezzoRiscFatture)
+                                PrezzoRiscFatturenum = Convert.ToDouble(PrezzoRiscFatture, New Globalization.CultureInfo("it-IT"))
 
                                 If PrezzoRiscFatturenum = 0 Then
                                     If BloccaAudio = False Then : My.Computer.Audio.Play(AppPath & "\audio\AVVISO.wav") : End If
@@ -251,19 +251,19 @@ Partial Public Class UsoComeECR
                 End If
 
                 If PrezzoPagIVA0.Length > 0 Then
-                    Preziva0 = Convert.ToDouble(PrezzoPagIVA0)
+                    Preziva0 = Convert.ToDouble(PrezzoPagIVA0, New Globalization.CultureInfo("it-IT"))
                 End If
                 If PrezzoPagIVA4.Length > 0 Then
-                    Preziva4 = Convert.ToDouble(PrezzoPagIVA4)
+                    Preziva4 = Convert.ToDouble(PrezzoPagIVA4, New Globalization.CultureInfo("it-IT"))
                 End If
                 If PrezzoPagIVA5.Length > 0 Then
-                    Preziva5 = Convert.ToDouble(PrezzoPagIVA5)
+                    Preziva5 = Convert.ToDouble(PrezzoPagIVA5, New Globalization.CultureInfo("it-IT"))
                 End If
                 If PrezzoPagIVA10.Length > 0 Then
-                    Preziva10 = Convert.ToDouble(PrezzoPagIVA10)
+                    Preziva10 = Convert.ToDouble(PrezzoPagIVA10, New Globalization.CultureInfo("it-IT"))
                 End If
                 If PrezzoPagIVA22.Length > 0 Then
-                    Preziva22 = Convert.ToDouble(PrezzoPagIVA22)
+                    Preziva22 = Convert.ToDouble(PrezzoPagIVA22, New Globalization.CultureInfo("it-IT"))
                 End If
 
                 If Preziva0 = 0 And Preziva4 = 0 And Preziva5 = 0 And Preziva10 = 0 And Preziva22 = 0 Then

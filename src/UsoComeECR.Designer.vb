@@ -1000,6 +1000,7 @@ Partial Class UsoComeECR
         Me.DateTimePicker2.Location = New Point(260, 70)
         Me.DateTimePicker2.Size = New Size(150, 20)
         Me.DateTimePicker2.TabIndex = 0
+        Me.DateTimePicker2.Format = DateTimePickerFormat.Short
         Me.Label7.AutoSize = True
         Me.Label7.Location = New Point(20, 103)
         Me.Label7.Text = "Numero Chiusura Fiscale"

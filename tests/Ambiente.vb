@@ -5,7 +5,7 @@ Imports System.Reflection
 
 Public Module Ambiente
 
-    Public Const Porta As Integer = 9201
+    Public ReadOnly Porta As Integer = CInt(If(Environment.GetEnvironmentVariable("TEST_PORTA"), "9201"))
 
     ''' <summary>Testi dei MsgBox comparsi, nell'ordine.</summary>
     Public ReadOnly Messaggi As New List(Of String)
