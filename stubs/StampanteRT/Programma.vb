@@ -1,8 +1,10 @@
 ' STAND-IN for the RT fiscal printer (a device these machines lack), not the real device.
 ' Transports of telreRio on one port: TCP on --tcp-ip (raw = CommType 3, or STX..CK..ETX framed =
 ' CommType 4 "TCP_DCR", told apart by the first byte) and UDP on --udp-ip (CommType 2, ENQ/ACK).
-' Usage: mono StampanteRT.exe [--porta N] [--fw new|old] [--tcp-ip A] [--udp-ip B]
+' Usage: mono StampanteRT.exe [--porta N] [--fw new|old] [--tcp-ip A] [--udp-ip B] [--inattiva]
 '        defaults: 9101, new, 127.0.0.1, 127.0.0.2. Runs until killed; one log line per command.
+'        --fw new reports firmware "OV01.11G", --fw old "F069.30" (Hydra "TN" without G/Z).
+'        --inattiva starts in the RT inactive period (FF bit 08 on new fw, t/ -> 78 on old fw) until ,/11/.
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Text
@@ -15,6 +17,7 @@ Module Programma
 
     Sub Main(args() As String)
         Dim porta = 9101, ipTcp = "127.0.0.1", ipUdp = "127.0.0.2"
+        Inattiva = args.Contains("--inattiva") : args = args.Where(Function(a) a <> "--inattiva").ToArray()
         For i = 0 To args.Length - 2 Step 2
             Select Case args(i)
                 Case "--porta" : porta = CInt(args(i + 1))
@@ -30,7 +33,7 @@ Module Programma
         Dim l As New TcpListener(IPAddress.Parse(ipTcp), porta)
         l.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
         l.Start()
-        Log($"StampanteRT stand-in: TCP {ipTcp}:{porta}, UDP {ipUdp}:{porta}, firmware {VersioneFW()}, matricola {Matricola()}")
+        Log($"StampanteRT stand-in: TCP {ipTcp}:{porta}, UDP {ipUdp}:{porta}, firmware {VersioneFW()}, matricola {Matricola()}{If(Inattiva, ", periodo inattivo", "")}")
         Call New Thread(Sub() ServiUDP(u)) With {.IsBackground = True}.Start()
         Do
             Dim c = l.AcceptTcpClient()
@@ -88,9 +91,8 @@ Module Programma
                     Dim testo = Enc.GetString(acc.ToArray(), 1, e - 1)
                     acc.RemoveRange(0, e + 1)
                     cmd = testo.Substring(0, Math.Max(0, testo.Length - 2))
-                Else                    ' CommType 3: raw, complete when it ends with "/" and the line is idle
-                    If acc(acc.Count - 1) <> AscW("/"c) Then Continue Do
-                    Thread.Sleep(30)
+                Else                    ' CommType 3: raw, complete when the line is idle (30 ms after "/", 40 ms otherwise: I/<code>/0)
+                    Thread.Sleep(If(acc(acc.Count - 1) = AscW("/"c), 30, 40))
                     If s.DataAvailable Then Continue Do
                     cmd = Enc.GetString(acc.ToArray())
                     acc.Clear()
