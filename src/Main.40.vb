@@ -499,7 +499,7 @@ ReadTimeoutReached:
         RiavviaImporta = False
         CheckCodaServer.WorkerReportsProgress = True
         CheckCodaServer.WorkerSupportsCancellation = True
-        CheckCodaServer.RunWorkerAsync()
+        If CheckCodaServerAttivo = False Then CheckCodaServer.RunWorkerAsync()
         CheckCodaServerAttivo = True
         Label223.Text = "" : Panel24.Visible = False
         RichiestaDatiInCorso = False
