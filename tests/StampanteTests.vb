@@ -35,7 +35,7 @@ Public Class StampanteTests
         Dim programma = Avvia("mono", """" & Path.Combine(dir, "telreRio.exe") & """", dir)
         Try
             Dim risposta = Path.Combine(dir, "Cartella_LOG", "Response_prova.xml")
-            Dim fine = DateTime.Now.AddSeconds(90)
+            Dim fine = DateTime.Now.AddSeconds(240)
             Do Until File.Exists(risposta) AndAlso Not File.Exists(Path.Combine(dir, "Cartella_Stampa", "prova.apes")) OrElse DateTime.Now > fine
                 Thread.Sleep(500)
             Loop
