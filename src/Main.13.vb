@@ -588,10 +588,10 @@ Partial Public Class Main
 
         CheckCodaServer.WorkerReportsProgress = True
         CheckCodaServer.WorkerSupportsCancellation = True
-        ' RunWorkerAsync throws InvalidOperationException if CheckCodaServer is still busy, and
-        ' nothing here catches it. The flags above are cleared first so the worker starts from
-        ' them.
-        CheckCodaServer.RunWorkerAsync()
+        ' RunWorkerAsync throws InvalidOperationException if CheckCodaServer is still busy, so it
+        ' is started only when it is stopped. The flags above are cleared first so the worker
+        ' starts from them.
+        If CheckCodaServerAttivo = False Then CheckCodaServer.RunWorkerAsync()
 
         CheckCodaServerAttivo = True
 

@@ -586,9 +586,9 @@ ReadTimeoutReached:
         RiavviaImporta = False
         CheckCodaServer.WorkerReportsProgress = True
         CheckCodaServer.WorkerSupportsCancellation = True
-        ' RunWorkerAsync throws if CheckCodaServer is still busy, and this call is outside any
-        ' Try.
-        CheckCodaServer.RunWorkerAsync()
+        ' RunWorkerAsync throws if CheckCodaServer is still busy, so it is started only when it
+        ' is stopped.
+        If CheckCodaServerAttivo = False Then CheckCodaServer.RunWorkerAsync()
         CheckCodaServerAttivo = True
         Label223.Text = "" : Panel24.Visible = False
         RichiestaDatiInCorso = False

@@ -730,8 +730,8 @@ proxElab:
         CheckCodaServer.WorkerReportsProgress = True
         CheckCodaServer.WorkerSupportsCancellation = True
         ' BackgroundWorker.RunWorkerAsync throws InvalidOperationException if CheckCodaServer is
-        ' still running, so this must only run when it is stopped.
-        CheckCodaServer.RunWorkerAsync()
+        ' still running, so it is started only when it is stopped.
+        If CheckCodaServerAttivo = False Then CheckCodaServer.RunWorkerAsync()
 
         CheckCodaServerAttivo = True
 
