@@ -16,6 +16,7 @@ if [ -n "$T" ] || [ ! -f $APP/bravoRix.ini ]; then
   sed -e "s#@APP@#$APP#g" -e "s#@COMM@#$C#" -e "s#@IP@#$IP#" -e "s#@PORTA@#9101#" stubs/bravoRix.ini > $APP/bravoRix.ini
 fi
 mkdir -p $APP/Cartella_Stampa $APP/Cartella_LOG
+[ -s /proc/asound/cards ] && ! grep -q "no soundcards" /proc/asound/cards || export ALSA_CONFIG_PATH="$(pwd)/stubs/audio/asound.conf"
 cp stubs/TXcurl/TXcurl.bat $APP/ && chmod +x $APP/TXcurl.bat
 PORTA=$(grep -a '^IPPort=' $APP/bravoRix.ini | tr -dc 0-9)
 mono stubs/StampanteRT/bin/Debug/net48/StampanteRT.exe --porta "${PORTA:-9101}" --fw "$FW" & ST=$!

@@ -6,6 +6,8 @@ cd "$(dirname "$0")"
 K=/etc/mono/registry/LocalMachine/hardware/description/system/centralprocessor/0
 [ -f $K/values.xml ] || { mkdir -p $K; echo '<values><value name="Identifier" type="string">Intel64 Family 6</value></values>' > $K/values.xml; }
 dotnet build stubs/StampanteRT -v q -nologo
+# No sound card here: the sounds go to a null device (stubs/audio), see the README.
+export ALSA_CONFIG_PATH="$PWD/stubs/audio/asound.conf"
 dotnet build tests -v q -nologo
 OUT=tests/bin/Debug/net48
 # The runner sits beside the exe, so that My.Application.Info.DirectoryPath (AppPath) is the test folder.
@@ -17,7 +19,7 @@ fi
 # A stand-in printer left by an earlier run would hold the tests' port.
 pkill -f "StampanteRT.exe --porta ${TEST_PORTA:-9201}" || true
 set +e
-MONO_IOMAP=all mono $OUT/xunit.console.exe $OUT/telreRio.Tests.dll -parallel none -noshadow -xml $OUT/risultati.xml "$@"
+MONO_IOMAP=all mono $OUT/xunit.console.exe $OUT/telreRio.Tests.dll -parallel none -noshadow -notrait Processo=figlio -xml $OUT/risultati.xml "$@"
 RC=$?
 pkill -f "StampanteRT.exe --porta ${TEST_PORTA:-9201}"
 set -e
