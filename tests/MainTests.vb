@@ -516,12 +516,7 @@ Public Class MainTests
             Assert.Contains("Modello=Vela SKy" & vbCrLf, File.ReadAllText(ini))
             Figlio(dir, porta, "Figlio_si_riavvia_iconizzato_e_esce_dal_menu")
         Finally
-            For Each p In Process.GetProcesses().Where(Function(x) x.ProcessName = "mono")
-                Try
-                    If File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains("--porta" & vbNullChar & porta) Then p.Kill()
-                Catch ex As Exception
-                End Try
-            Next
+            Process.Start("pkill", "-f ""StampanteRT.exe --porta " & porta & """").WaitForExit()     ' la sostitutiva del figlio
         End Try
     End Sub
 
