@@ -1,5 +1,7 @@
 ' Ambiente dei test: un solo thread per le finestre, la stampante sostitutiva (stubs/StampanteRT),
 ' il file bravoRix.ini scritto accanto all'exe e le risposte automatiche ai MsgBox.
+Imports System.Net
+Imports System.Net.Sockets
 Imports System.Threading
 Imports System.Reflection
 
@@ -118,6 +120,74 @@ Public Module Ambiente
         File.WriteAllText(Path.Combine(Cartella, "bravoRix.ini"), testo)
         Directory.CreateDirectory(Path.Combine(Cartella, "Cartella_Stampa"))
         Directory.CreateDirectory(Path.Combine(Cartella, "Cartella_LOG"))
+    End Sub
+
+    ''' <summary>Preme un controllo (PictureBox compresi) come un clic dell'utente.</summary>
+    Public Sub Clic(c As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>Risponde alla finestra di salvataggio (modale) col nome dato, come l'utente.</summary>
+    Public Sub Salva(dlg As FileDialog, nome As String)
+        If File.Exists(nome) Then File.Delete(nome)
+        Dim t As New System.Windows.Forms.Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               Dim f = CType(GetType(CommonDialog).GetField("form", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Form)
+                               If f Is Nothing OrElse Not f.Visible Then Return
+                               t.Stop()
+                               CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), ComboBox).Text = nome
+                               CType(GetType(FileDialog).GetField("openSaveButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Button).PerformClick()
+                           End Sub
+        t.Start()
+    End Sub
+
+    ' Il tramite: una porta davanti alla stampante sostitutiva che annota i comandi e può sostituirne le risposte,
+    ' come una stampante guasta. Le finestre vi si collegano con PortaUDP = PortaTramite().
+
+    ''' <summary>Comandi giunti al tramite, nell'ordine.</summary>
+    Public ReadOnly Comandi As New List(Of String)
+    ''' <summary>Risposte sostituite dal tramite: comando (inizio, senza la "/" iniziale) -> risposta.</summary>
+    Public ReadOnly Guasti As New Dictionary(Of String, String)
+    Private tramite As TcpListener
+
+    Public Function PortaTramite() As Integer
+        If tramite Is Nothing Then
+            tramite = New TcpListener(IPAddress.Loopback, 0)
+            tramite.Start()
+            Call New Thread(Sub()
+                                Do
+                                    Dim c = tramite.AcceptTcpClient()
+                                    Call New Thread(Sub() Inoltra(c)) With {.IsBackground = True}.Start()
+                                Loop
+                            End Sub) With {.IsBackground = True}.Start()
+        End If
+        Return CType(tramite.LocalEndpoint, IPEndPoint).Port
+    End Function
+
+    Private Sub Inoltra(c As TcpClient)
+        Try
+            Using s As New TcpClient("127.0.0.1", Porta)
+                Dim a = c.GetStream(), b = s.GetStream(), buf(8191) As Byte
+                Do
+                    Dim n = a.Read(buf, 0, buf.Length)
+                    If n <= 0 Then Exit Do
+                    Dim cmd = Text.Encoding.UTF8.GetString(buf, 0, n), g As String
+                    SyncLock Comandi
+                        Comandi.Add(cmd)
+                        g = Guasti.Where(Function(x) cmd.TrimStart("/"c).StartsWith(x.Key)).Select(Function(x) x.Value).FirstOrDefault()
+                    End SyncLock
+                    If g Is Nothing Then
+                        b.Write(buf, 0, n)
+                        n = b.Read(buf, 0, buf.Length)
+                    Else
+                        n = Text.Encoding.UTF8.GetBytes(g, 0, g.Length, buf, 0)
+                    End If
+                    a.Write(buf, 0, n)
+                Loop
+            End Using
+        Catch ex As Exception
+        End Try
+        c.Close()
     End Sub
 
 End Module

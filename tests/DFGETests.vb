@@ -1,10 +1,8 @@
 ' Lettura DFGE (Button209 di Main) e Trasmissioni Lotteria (Button211) contro la stampante sostitutiva,
 ' aperte, usate e chiuse dai loro tasti. La stampante riparte una volta dallo stato iniziale: chiusure 1-3 dei
 ' tre giorni passati (tre scontrini ciascuna, un file lotteria ciascuna: 1 e 2 trasmessi, 3 no), giornata vuota.
-Imports System.Net
 Imports System.Net.Sockets
 Imports System.Reflection
-Imports System.Text
 Imports System.Threading
 Imports telreRio
 
@@ -13,9 +11,6 @@ Public Class DFGETests
 
     Private Const NP As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
     Private Shared fwAttuale As String = ""
-    ''' <summary>Risposte sostituite da PortaGuasta: comando (inizio) -> risposta.</summary>
-    Private Shared ReadOnly Guasti As New Dictionary(Of String, String)
-    Private Shared tramite As TcpListener
 
     Private ReadOnly Property M As telreRio.Main
         Get
@@ -26,10 +21,6 @@ Public Class DFGETests
     Private Shared Function Voci(l As ListBox) As List(Of String)
         Return l.Items.Cast(Of Object).Select(Function(x) x.ToString.Trim).ToList()
     End Function
-
-    Private Shared Sub Clic(c As Control)
-        GetType(Control).GetMethod("OnClick", NP).Invoke(c, {EventArgs.Empty})
-    End Sub
 
     Private Function Campo(nome As String) As Boolean
         Return CBool(GetType(telreRio.Main).GetField(nome, NP).GetValue(M))
@@ -121,62 +112,9 @@ Public Class DFGETests
         Assert.Contains("<ESITO>OK</ESITO>", File.ReadAllText(risp).Replace(" ", "").ToUpper)
     End Sub
 
-    ''' <summary>Risponde alla finestra di salvataggio (modale) col nome dato, come l'utente.</summary>
-    Private Shared Sub Salva(dlg As FileDialog, nome As String)
-        If File.Exists(nome) Then File.Delete(nome)
-        Dim t As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub()
-                               Dim f = CType(GetType(CommonDialog).GetField("form", NP).GetValue(dlg), Form)
-                               If f Is Nothing OrElse Not f.Visible Then Return
-                               t.Stop()
-                               CType(GetType(FileDialog).GetField("fileNameComboBox", NP).GetValue(dlg), ComboBox).Text = nome
-                               CType(GetType(FileDialog).GetField("openSaveButton", NP).GetValue(dlg), Button).PerformClick()
-                           End Sub
-        t.Start()
-    End Sub
-
-    ''' <summary>Porta di una stampante guasta: inoltra ogni comando alla sostitutiva, tranne quelli in Guasti.</summary>
-    Private Shared Function PortaGuasta() As Integer
-        If tramite Is Nothing Then
-            tramite = New TcpListener(IPAddress.Loopback, 0)
-            tramite.Start()
-            Call New Thread(Sub()
-                                Do
-                                    Dim c = tramite.AcceptTcpClient()
-                                    Call New Thread(Sub() Inoltra(c)) With {.IsBackground = True}.Start()
-                                Loop
-                            End Sub) With {.IsBackground = True}.Start()
-        End If
-        Return CType(tramite.LocalEndpoint, IPEndPoint).Port
-    End Function
-
-    Private Shared Sub Inoltra(c As TcpClient)
-        Try
-            Using s As New TcpClient("127.0.0.1", Porta)
-                Dim a = c.GetStream(), b = s.GetStream(), buf(8191) As Byte
-                Do
-                    Dim n = a.Read(buf, 0, buf.Length)
-                    If n <= 0 Then Exit Do
-                    Dim cmd = Encoding.UTF8.GetString(buf, 0, n).TrimStart("/"c)
-                    Dim g = Guasti.FirstOrDefault(Function(x) cmd.StartsWith(x.Key))
-                    If g.Key IsNot Nothing Then
-                        Dim o = Encoding.UTF8.GetBytes(g.Value)
-                        a.Write(o, 0, o.Length)
-                    Else
-                        b.Write(buf, 0, n)
-                        n = b.Read(buf, 0, buf.Length)
-                        a.Write(buf, 0, n)
-                    End If
-                Loop
-            End Using
-        Catch ex As Exception
-        End Try
-        c.Close()
-    End Sub
-
-    ''' <summary>Apre la finestra collegata alla stampante guasta (PortaUDP è anche la porta TCP delle finestre).</summary>
+    ''' <summary>Apre la finestra collegata al tramite (PortaUDP è anche la porta TCP delle finestre).</summary>
     Private Function ConGuasti(apri As Func(Of Form)) As Form
-        PortaUDP = PortaGuasta()
+        PortaUDP = PortaTramite()
         Try
             Return apri()
         Finally
@@ -315,20 +253,6 @@ Public Class DFGETests
                    Assert.Equal("ATTENZIONE!! Esportazione Documento su file TXT eseguita con successo!", Messaggi.Last)
                    Assert.Contains("DOCUMENTO N. 0003-0001", File.ReadAllText(nome))
                    Assert.Equal(String.Concat(d.ListBox1.Items.Cast(Of Object).Select(Function(x) x.ToString & vbCrLf)), File.ReadAllText(nome))
-               End Sub)
-    End Sub
-
-    <Fact>
-    Public Sub DFGE_aiuto_apre_la_documentazione_e_torna()
-        Pronto()
-        Esegui(Sub()
-                   Dim d = ApriDFGE()
-                   Clic(d.PictureBox4)
-                   Dim doc = Global.telreRio.My.MyProject.Forms.Documentazione
-                   Assert.True(doc.Visible AndAlso Not d.Visible)
-                   Assert.StartsWith("telreRio - LETTURA DFGE", doc.TextBox1.Text)
-                   doc.Button1.PerformClick()
-                   Assert.True(Attendi(Function() d.Visible, 5))
                End Sub)
     End Sub
 
@@ -490,20 +414,6 @@ Public Class DFGETests
                    Assert.Contains("<Progressivo>1</Progressivo>", File.ReadAllText(Path.Combine(cartellaXml, "lotteria_DCL10_1_01_TX_" & d1 & ".xml")))
                    Assert.Contains("<Esito>AC</Esito>", File.ReadAllText(Path.Combine(cartellaXml, "lotteria_DCL10_1_01_Esito_" & d1 & ".xml")))
                    Assert.Contains("<Progressivo>3</Progressivo>", File.ReadAllText(Path.Combine(cartellaXml, "lotteria_DCL10_3_01_NOTX_" & d3 & ".xml")))
-               End Sub)
-    End Sub
-
-    <Fact>
-    Public Sub Lotteria_aiuto_apre_la_documentazione_e_torna()
-        Pronto()
-        Esegui(Sub()
-                   Dim l = ApriLotteria()
-                   Clic(l.PictureBox4)
-                   Dim doc = Global.telreRio.My.MyProject.Forms.Documentazione
-                   Assert.True(doc.Visible AndAlso Not l.Visible)
-                   Assert.StartsWith("telreRio - TRASMISSIONI LOTTERIA", doc.TextBox1.Text)
-                   doc.Button1.PerformClick()
-                   Assert.True(Attendi(Function() l.Visible, 5))
                End Sub)
     End Sub
 

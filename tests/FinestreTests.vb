@@ -52,10 +52,6 @@ Public Class FinestreTests
         Assert.True(fatto(), b.Name & " non apre la finestra")
     End Sub
 
-    Private Shared Sub Clicca(c As Control)
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
-    End Sub
-
     ''' <summary>Apre una finestra da un tasto di Main e attende che abbia finito di leggere la stampante.</summary>
     Private Shared Function Apri(Of T As Form)(tasto As Func(Of Button), pronta As Func(Of T, Boolean)) As T
         Dim f As T = Nothing
@@ -82,7 +78,7 @@ Public Class FinestreTests
     ''' <summary>Chiude una finestra aperta da Main col suo tasto: Main torna visibile e collegato.</summary>
     Private Shared Sub Torna(f As Form, chiudi As Control)
         Esegui(Sub()
-                   Clicca(chiudi)
+                   Clic(chiudi)
                    Assert.False(f.Visible)
                    Assert.True(M.Visible)
                    Assert.True(Attendi(Function() StampanteConnessa, 20))
@@ -92,7 +88,7 @@ Public Class FinestreTests
     ''' <summary>PictureBox4 di una finestra: la sua pagina di DOC, e alla chiusura di nuovo la finestra.</summary>
     Private Shared Sub Pagina(chi As Form, pb As PictureBox, nome As String)
         Esegui(Sub()
-                   Clicca(pb)
+                   Clic(pb)
                    Dim d = Aperta(Of Documentazione)()
                    Assert.False(chi.Visible)
                    Assert.Equal(File.ReadAllText(Path.Combine(Cartella, "DOC", nome & ".txt")), d.TextBox1.Text)

@@ -48,10 +48,6 @@ Public Class MainTests
                             End Function, 10), tasto.Name)
     End Sub
 
-    Private Shared Sub Clic(c As Control)
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
-    End Sub
-
     Private Shared Function Campo(nome As String) As Object
         Return GetType(Main).GetField(nome, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(M)
     End Function
@@ -67,19 +63,6 @@ Public Class MainTests
         Next
         File.WriteAllText(f, String.Join(vbCrLf, righe) & vbCrLf)
         Assert.True(Attendi(Function() Not File.Exists(f) AndAlso Not File.Exists(Path.ChangeExtension(f, ".apes")) AndAlso Not CBool(Campo("FileInStampa")), 60), "file non servito: " & nome)
-    End Sub
-    ''' <summary>Risponde alla prossima finestra di salvataggio col nome dato, come l'utente.</summary>
-    Private Shared Sub RispondiSalva(nome As String)
-        Dim t As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub()
-                               ' il SaveFileDialog di Mono è un DialogForm: nome del file e Salva
-                               Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.GetType.Name = "DialogForm" AndAlso x.Visible)
-                               If f Is Nothing Then Return
-                               t.Dispose()
-                               f.Controls.OfType(Of ComboBox).First(Function(c) c.TabIndex = 1).Text = nome
-                               f.AcceptButton.PerformClick()
-                           End Sub
-        t.Start()
     End Sub
     Private Shared Function Response(nome As String) As String
         Return File.ReadAllText(Path.Combine(Log, "Response_" & nome & ".xml"))
@@ -330,7 +313,7 @@ Public Class MainTests
         Esegui(Sub()
                    Assert.True(Attendi(Function() M.ListBox1.Items.Count > 0, 10))
                    Dim righe = M.ListBox1.Items.Cast(Of Object).Select(Function(x) x.ToString.Trim).ToList()
-                   RispondiSalva(nome)
+                   Salva(M.SaveFileDialog1, nome)
                    M.Button132.PerformClick()
                    Assert.Equal(righe, File.ReadAllLines(nome).Take(righe.Count))
                    M.Button131.PerformClick()
@@ -417,7 +400,7 @@ Public Class MainTests
         Esegui(Sub()
                    M.Button215.PerformClick()
                    M.TextBox4.Text = "ROSSI" : M.TextBox5.Text = "MARIO"
-                   RispondiSalva(pdf)
+                   Salva(M.SaveFileDialog1, pdf)
                    M.Button7.PerformClick()
                End Sub)
         Assert.StartsWith("%PDF", File.ReadAllText(pdf))

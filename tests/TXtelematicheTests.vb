@@ -1,7 +1,6 @@
 ' Trasmissioni Corrispettivi (TXtelematiche, Button210 di Main) contro la stampante sostitutiva e il sostituto
 ' dell'A.d.E. (TXcurl.bat accanto all'exe). Stampante di partenza: chiusure 1-3 dei tre giorni passati, 1 e 2
 ' trasmesse, 3 no. Un test che la cambia (o la vuole col vecchio firmware) la fa ripartire alla fine.
-Imports System.Net
 Imports System.Net.Sockets
 Imports System.Reflection
 Imports System.Text
@@ -12,8 +11,6 @@ Public Class TXtelematicheTests
     Implements IDisposable
 
     Private Shared fwAttuale As String = ""
-    Private Shared guasto As String = ""     ' risposta della porta guasta ai comandi ,/101/
-    Private Shared tramite As TcpListener
     Private sporca As Boolean
 
     Private Shared ReadOnly Property M As telreRio.Main
@@ -25,10 +22,6 @@ Public Class TXtelematicheTests
     Private Shared Function Campo(nome As String) As Boolean
         Return CBool(GetType(telreRio.Main).GetField(nome, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(M))
     End Function
-
-    Private Shared Sub Clic(c As Control)
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
-    End Sub
 
     ''' <summary>
     ''' Main mostrato e collegato alla stampante di partenza col firmware fw. La stampante riparte mentre Main, per
@@ -167,57 +160,6 @@ Public Class TXtelematicheTests
         t.Button5.PerformClick()
         Assert.Equal(3, Messaggi.Count)
         Assert.StartsWith("ATTENZIONE!! E' richiesto l'invio del file XML dell'Azzeramento Fiscale 3 con stato ESPORTATO", Messaggi(0))
-    End Sub
-
-    ''' <summary>Risponde alla finestra di salvataggio (modale) col nome dato, come l'utente.</summary>
-    Private Shared Sub Salva(dlg As FileDialog, nome As String)
-        If File.Exists(nome) Then File.Delete(nome)
-        Dim t As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler t.Tick, Sub()
-                               Dim f = CType(GetType(CommonDialog).GetField("form", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Form)
-                               If f Is Nothing OrElse Not f.Visible Then Return
-                               t.Stop()
-                               CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), ComboBox).Text = nome
-                               CType(GetType(FileDialog).GetField("openSaveButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Button).PerformClick()
-                           End Sub
-        t.Start()
-    End Sub
-
-    ''' <summary>Porta di una stampante guasta: risponde guasto ai comandi ,/101/ e inoltra gli altri alla sostitutiva.</summary>
-    Private Shared Function PortaGuasta() As Integer
-        If tramite Is Nothing Then
-            tramite = New TcpListener(IPAddress.Loopback, 0)
-            tramite.Start()
-            Call New Thread(Sub()
-                                Do
-                                    Dim c = tramite.AcceptTcpClient()
-                                    Call New Thread(Sub() Inoltra(c)) With {.IsBackground = True}.Start()
-                                Loop
-                            End Sub) With {.IsBackground = True}.Start()
-        End If
-        Return CType(tramite.LocalEndpoint, IPEndPoint).Port
-    End Function
-
-    Private Shared Sub Inoltra(c As TcpClient)
-        Try
-            Using s As New TcpClient("127.0.0.1", Porta)
-                Dim a = c.GetStream(), b = s.GetStream(), buf(8191) As Byte
-                Do
-                    Dim n = a.Read(buf, 0, buf.Length)
-                    If n <= 0 Then Exit Do
-                    If Encoding.UTF8.GetString(buf, 0, n).TrimStart("/"c).StartsWith(",/101/") Then
-                        Dim o = Encoding.UTF8.GetBytes(guasto)
-                        a.Write(o, 0, o.Length)
-                    Else
-                        b.Write(buf, 0, n)
-                        n = b.Read(buf, 0, buf.Length)
-                        a.Write(buf, 0, n)
-                    End If
-                Loop
-            End Using
-        Catch ex As Exception
-        End Try
-        c.Close()
     End Sub
 
     ' ------------------------------------------------------------------ i lavori
@@ -364,20 +306,6 @@ Public Class TXtelematicheTests
     End Sub
 
     <Fact>
-    Public Sub Aiuto_apre_la_documentazione_e_torna()
-        Pronto()
-        Esegui(Sub()
-                   Dim t = Apri()
-                   Clic(t.PictureBox4)
-                   Dim doc = Global.telreRio.My.MyProject.Forms.Documentazione
-                   Assert.True(doc.Visible AndAlso Not t.Visible)
-                   Assert.StartsWith("telreRio - TRASMISSIONI CORRISPETTIVI", doc.TextBox1.Text)
-                   doc.Button1.PerformClick()
-                   Assert.True(Attendi(Function() t.Visible, 5))
-               End Sub)
-    End Sub
-
-    <Fact>
     Public Sub Chiusura_riporta_Main_collegato_e_il_server_stampa()
         Pronto()
         Esegui(Sub()
@@ -400,7 +328,7 @@ Public Class TXtelematicheTests
     Public Sub Codici_51_e_59_nella_lettura_XML()
         Pronto()
         Esegui(Sub()
-                   PortaUDP = PortaGuasta()
+                   PortaUDP = PortaTramite()
                    Dim t As TXtelematiche
                    Try
                        t = Apri()
@@ -410,7 +338,7 @@ Public Class TXtelematicheTests
                    t.NumericUpDown4.Value = 1
                    Cerca(t, t.RadioButton1, t.RadioButton3)
                    For Each c In {"51", "59"}
-                       guasto = c & "/00/00/"
+                       Guasti.Clear() : Guasti(",/101/") = c & "/00/00/"
                        Assert.Equal({If(c = "51", "Attenzione!! Nessun dato corrispettivi per la Chiusura 1!", "Attenzione!! Errore di impostazione del range di ricerca!")}, LeggiXml(t, 0))
                    Next
                End Sub)

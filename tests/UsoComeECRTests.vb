@@ -2,11 +2,8 @@
 ' contro la stampante sostitutiva. La finestra parla con la stampante attraverso un tramite che annota i comandi
 ' (Z, X, tasti e codice lotteria non mostrano nulla) e può sostituirne le risposte. A fine classe la stampante
 ' torna al firmware nuovo, riletto da Main.
-Imports System.Net
 Imports System.Net.Sockets
 Imports System.Reflection
-Imports System.Text
-Imports System.Threading
 Imports telreRio
 
 Public Class UsoComeECRTests
@@ -20,10 +17,6 @@ Public Class UsoComeECRTests
         End Sub
     End Class
 
-    Private Shared ReadOnly Comandi As New List(Of String)
-    ''' <summary>Risposte sostituite dal tramite: comando (inizio) -> risposta.</summary>
-    Private Shared ReadOnly Guasti As New Dictionary(Of String, String)
-    Private Shared tramite As TcpListener
 
     Private Shared ReadOnly Property M As Main
         Get
@@ -36,10 +29,6 @@ Public Class UsoComeECRTests
     Private Shared Function Campo(nome As String) As Object
         Return GetType(Main).GetField(nome, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(M)
     End Function
-
-    Private Shared Sub Clic(c As Control)
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
-    End Sub
 
     ''' <summary>Main mostrato e collegato alla stampante col firmware fw (riletto come all'avvio), nessuna finestra figlia aperta.</summary>
     Private Shared Sub Pronto(Optional fw As String = "old")
@@ -83,8 +72,7 @@ Public Class UsoComeECRTests
 
     ''' <summary>Apre Uso come ECR da Button208 di Main (ripremuto mentre Main serve la cartella), collegata al tramite.</summary>
     Private Shared Function Apri() As UsoComeECR
-        AvviaTramite()
-        PortaUDP = CType(tramite.LocalEndpoint, IPEndPoint).Port
+        PortaUDP = PortaTramite()
         Assert.True(Attendi(Function()
                                 If M.Visible Then M.Button208.PerformClick()
                                 Return Not M.Visible
@@ -116,44 +104,6 @@ Public Class UsoComeECRTests
             Return l
         End SyncLock
     End Function
-
-    Private Shared Sub AvviaTramite()
-        If tramite IsNot Nothing Then Return
-        tramite = New TcpListener(IPAddress.Loopback, 0)
-        tramite.Start()
-        Call New Thread(Sub()
-                            Do
-                                Dim c = tramite.AcceptTcpClient()
-                                Call New Thread(Sub() Inoltra(c)) With {.IsBackground = True}.Start()
-                            Loop
-                        End Sub) With {.IsBackground = True}.Start()
-    End Sub
-
-    Private Shared Sub Inoltra(c As TcpClient)
-        Try
-            Using s As New TcpClient("127.0.0.1", Porta)
-                Dim a = c.GetStream(), b = s.GetStream(), buf(8191) As Byte
-                Do
-                    Dim n = a.Read(buf, 0, buf.Length)
-                    If n <= 0 Then Exit Do
-                    Dim cmd = Encoding.UTF8.GetString(buf, 0, n), g As String
-                    SyncLock Comandi
-                        Comandi.Add(cmd)
-                        g = Guasti.Where(Function(x) cmd.StartsWith(x.Key)).Select(Function(x) x.Value).FirstOrDefault()
-                    End SyncLock
-                    If g Is Nothing Then
-                        b.Write(buf, 0, n)
-                        n = b.Read(buf, 0, buf.Length)
-                    Else
-                        n = Encoding.UTF8.GetBytes(g, 0, g.Length, buf, 0)
-                    End If
-                    a.Write(buf, 0, n)
-                Loop
-            End Using
-        Catch ex As Exception
-        End Try
-        c.Close()
-    End Sub
 
     ''' <summary>Un file stampato dal server di stampa di Main: il testo della sua Response.</summary>
     Private Shared Function Stampa(nome As String, ParamArray righe() As String) As String
@@ -459,21 +409,6 @@ Public Class UsoComeECRTests
                                  "ATTENZIONE!! Invio Codice Lotteria eseguito con successo!"}, Messaggi)
                    Assert.Equal({"I/ABCD1234/0/", "I/ABCD1234/0/"}, Inviati())
                    Assert.False(u.Panel7.Visible)
-                   Chiudi(u)
-               End Sub)
-    End Sub
-
-    <Fact>
-    Public Sub Aiuto_apre_la_documentazione_e_torna()
-        Pronto()
-        Esegui(Sub()
-                   Dim u = Apri()
-                   Clic(u.PictureBox4)
-                   Dim doc = Global.telreRio.My.MyProject.Forms.Documentazione
-                   Assert.True(doc.Visible AndAlso Not u.Visible)
-                   Assert.StartsWith("telreRio - USO COME ECR", doc.TextBox1.Text)
-                   doc.Button1.PerformClick()
-                   Assert.True(Attendi(Function() u.Visible, 5))
                    Chiudi(u)
                End Sub)
     End Sub
