@@ -122,6 +122,20 @@ Public Module Ambiente
         Directory.CreateDirectory(Path.Combine(Cartella, "Cartella_LOG"))
     End Sub
 
+    ''' <summary>
+    ''' Main rilegge la stampante come all'avvio (così vede un altro firmware senza riavviarsi): chiude servizi e
+    ''' collegamento, spegne i tasti e fa ripartire la richiesta dei dati iniziali, alla quale AttivaTasti li
+    ''' riaccende secondo il firmware letto (Button215 solo col nuovo). Sul thread delle finestre.
+    ''' </summary>
+    Public Sub RileggiStampante()
+        Const nascosto = BindingFlags.NonPublic Or BindingFlags.Instance
+        Dim m = Global.telreRio.My.MyProject.Forms.Main
+        GetType(Global.telreRio.Main).GetMethod("Close_Worker", nascosto).Invoke(m, Nothing)
+        GetType(Global.telreRio.Main).GetMethod("DisattivaTastiMain", nascosto).Invoke(m, Nothing)
+        GetType(Global.telreRio.Main).GetField("RichiestaDatiIniziali", nascosto).SetValue(m, False)
+        m.Timer_Check.Enabled = True
+    End Sub
+
     ''' <summary>Preme un controllo (PictureBox compresi) come un clic dell'utente.</summary>
     Public Sub Clic(c As Control)
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})

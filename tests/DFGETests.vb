@@ -28,15 +28,13 @@ Public Class DFGETests
 
     ''' <summary>
     ''' Main mostrato e collegato alla stampante col firmware fw. La prima volta nel giro e a ogni cambio di firmware
-    ''' la stampante riparte dallo stato iniziale mentre Main, per DFGE, ha chiuso il collegamento; al ritorno Main
-    ''' la rilegge come all'avvio.
+    ''' la stampante riparte dallo stato iniziale e Main la rilegge come all'avvio.
     ''' </summary>
     Private Sub Pronto(Optional fw As String = "new")
         Dim collegato As Boolean
         PortaUDP = Porta
         Esegui(Sub() collegato = M.Visible AndAlso StampanteConnessa)
         If Not collegato OrElse fw <> fwAttuale Then
-            If collegato Then Esegui(Sub() ApriDFGE())
             FermaStampante() : AvviaStampante(fw) : ScriviIni(3)
             For i = 1 To 150        ' Main non riprova se la stampante non risponde ancora
                 Try
@@ -48,8 +46,7 @@ Public Class DFGETests
                 End Try
             Next
             Esegui(Sub()
-                       GetType(telreRio.Main).GetField("RichiestaDatiIniziali", NP).SetValue(M, False)
-                       If collegato Then Clic(Global.telreRio.My.MyProject.Forms.DFGE.PictureBox2) Else M.Show()
+                       If M.Visible Then RileggiStampante() Else M.Show()
                        Assert.True(Attendi(Function() M.Visible AndAlso StampanteConnessa AndAlso Campo("RichiestaDatiIniziali") AndAlso
                                                Not Campo("RichiestaDatiInCorso") AndAlso ModelloNewFW = (fw = "new"), 60), "Main non si collega")
                    End Sub)

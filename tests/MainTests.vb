@@ -27,9 +27,7 @@ Public Class MainTests
                    If Not M.Visible Then
                        ScriviIni(3) : M.Show()
                    ElseIf ripartita OrElse Not ModelloNewFW OrElse Not M.Button215.Enabled OrElse Not ImportaAttivo Then
-                       Chiama("Close_Worker") : Chiama("DisattivaTastiMain")
-                       GetType(Main).GetField("RichiestaDatiIniziali", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(M, False)
-                       M.Timer_Check.Enabled = True
+                       RileggiStampante()
                    End If
                    Collegato()
                End Sub)

@@ -40,15 +40,11 @@ Public Class UsoComeECRTests
         ' Altro firmware, o server di stampa fermo (vedi Apri): come a un riavvio, Main ferma servizi e collegamento e rilegge la stampante.
         Dim rileggi As Boolean
         Esegui(Sub() rileggi = M.Visible AndAlso (ModelloNewFW <> (fw = "new") OrElse Not Attendi(AddressOf Sano, 5)))
-        If rileggi Then Esegui(Sub() GetType(Main).GetMethod("Close_Worker", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(M, Nothing))
         AvviaStampante(fw)
         Esegui(Sub()
                    ' La richiesta dei dati iniziali, se la stampante non risponde ancora, è abbandonata senza riprovare.
                    Assert.True(Attendi(AddressOf InAscolto, 30), "la stampante non parte")
-                   If rileggi Then
-                       GetType(Main).GetField("RichiestaDatiIniziali", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(M, False)
-                       M.Timer_Check.Enabled = True
-                   End If
+                   If rileggi Then RileggiStampante()
                    If Not M.Visible Then ScriviIni(3) : M.Show()
                    Assert.True(Attendi(Function() Sano() AndAlso ModelloNewFW = (fw = "new"), 60), "Main non collegato")
                End Sub)
