@@ -123,17 +123,20 @@ Public Module Ambiente
     End Sub
 
     ''' <summary>
-    ''' Main rilegge la stampante come all'avvio (così vede un altro firmware senza riavviarsi): chiude servizi e
-    ''' collegamento, spegne i tasti e fa ripartire la richiesta dei dati iniziali, alla quale AttivaTasti li
-    ''' riaccende secondo il firmware letto (Button215 solo col nuovo). Sul thread delle finestre.
+    ''' Main rilegge la stampante come all'avvio (così vede un altro firmware senza riavviarsi), in due tempi: FermaMain,
+    ''' prima che la sostitutiva riparta, chiude servizi e collegamento e spegne i tasti; RileggiStampante, quando la
+    ''' sostitutiva risponde, fa ripartire la richiesta dei dati iniziali, alla quale AttivaTasti riaccende i tasti
+    ''' secondo il firmware letto (Button215 solo col nuovo). Sul thread delle finestre.
     ''' </summary>
-    Public Sub RileggiStampante()
+    Public Sub FermaMain()
         Const nascosto = BindingFlags.NonPublic Or BindingFlags.Instance
-        Dim m = Global.telreRio.My.MyProject.Forms.Main
-        GetType(Global.telreRio.Main).GetMethod("Close_Worker", nascosto).Invoke(m, Nothing)
-        GetType(Global.telreRio.Main).GetMethod("DisattivaTastiMain", nascosto).Invoke(m, Nothing)
-        GetType(Global.telreRio.Main).GetField("RichiestaDatiIniziali", nascosto).SetValue(m, False)
-        m.Timer_Check.Enabled = True
+        GetType(Global.telreRio.Main).GetMethod("Close_Worker", nascosto).Invoke(Global.telreRio.My.MyProject.Forms.Main, Nothing)
+        GetType(Global.telreRio.Main).GetMethod("DisattivaTastiMain", nascosto).Invoke(Global.telreRio.My.MyProject.Forms.Main, Nothing)
+    End Sub
+
+    Public Sub RileggiStampante()
+        GetType(Global.telreRio.Main).GetField("RichiestaDatiIniziali", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Global.telreRio.My.MyProject.Forms.Main, False)
+        Global.telreRio.My.MyProject.Forms.Main.Timer_Check.Enabled = True
     End Sub
 
     ''' <summary>Preme un controllo (PictureBox compresi) come un clic dell'utente.</summary>

@@ -35,6 +35,7 @@ Public Class DFGETests
         PortaUDP = Porta
         Esegui(Sub() collegato = M.Visible AndAlso StampanteConnessa)
         If Not collegato OrElse fw <> fwAttuale Then
+            If collegato Then Esegui(AddressOf FermaMain)
             FermaStampante() : AvviaStampante(fw) : ScriviIni(3)
             For i = 1 To 150        ' Main non riprova se la stampante non risponde ancora
                 Try

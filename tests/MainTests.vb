@@ -27,7 +27,7 @@ Public Class MainTests
                    If Not M.Visible Then
                        ScriviIni(3) : M.Show()
                    ElseIf ripartita OrElse Not ModelloNewFW OrElse Not M.Button215.Enabled OrElse Not ImportaAttivo Then
-                       RileggiStampante()
+                       FermaMain() : RileggiStampante()
                    End If
                    Collegato()
                End Sub)

@@ -40,6 +40,7 @@ Public Class UsoComeECRTests
         ' Altro firmware, o server di stampa fermo (vedi Apri): come a un riavvio, Main ferma servizi e collegamento e rilegge la stampante.
         Dim rileggi As Boolean
         Esegui(Sub() rileggi = M.Visible AndAlso (ModelloNewFW <> (fw = "new") OrElse Not Attendi(AddressOf Sano, 5)))
+        If rileggi Then Esegui(AddressOf FermaMain)
         AvviaStampante(fw)
         Esegui(Sub()
                    ' La richiesta dei dati iniziali, se la stampante non risponde ancora, è abbandonata senza riprovare.
