@@ -14,13 +14,17 @@ OUT=tests/bin/Debug/net48
 cp -r ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/. $OUT/
 cp stubs/TXcurl/TXcurl.bat $OUT/ 2>/dev/null && chmod +x $OUT/TXcurl.bat || true
 if [ -z "${DISPLAY:-}" ]; then
-  Xvfb :97 -screen 0 1280x1024x24 >/dev/null 2>&1 & XV=$!; trap 'kill $XV' EXIT; export DISPLAY=:97; sleep 1
+  Xvfb :97 -screen 0 1280x1024x24 >/dev/null 2>&1 & XV=$!; trap 'kill $XV' EXIT; export DISPLAY=:97
+  for i in $(seq 100); do [ -S /tmp/.X11-unix/X97 ] && break; sleep 0.1; done     # slower on a loaded machine
 fi
 # A stand-in printer left by an earlier run would hold the tests' port.
 pkill -f "StampanteRT.exe --porta ${TEST_PORTA:-9201}" || true
 set +e
+rm -f $OUT/risultati.xml
 MONO_IOMAP=all mono $OUT/xunit.console.exe $OUT/telreRio.Tests.dll -parallel none -noshadow -notrait Processo=figlio -xml $OUT/risultati.xml "$@"
 RC=$?
+# The program ends the process (End) when Main closes: a run cut short that way exits 0 without results.
+[ -f $OUT/risultati.xml ] || { echo "the test run ended before writing its results"; RC=1; }
 pkill -f "StampanteRT.exe --porta ${TEST_PORTA:-9201}"
 set -e
 python3 - "$OUT/risultati.xml" <<'PY' || true

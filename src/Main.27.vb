@@ -87,6 +87,8 @@ Partial Public Class Main
                 funcReturn = InviaUnoRS232("t/")
             ElseIf CommType = CommTypeEnum.UDP Then
                 funcReturn = InviaUnoUDP("t/")
+            ElseIf CommType = CommTypeEnum.TCP_DCR Then
+                funcReturn = InviaUnoTCP_DCR("t/")
             Else
                 funcReturn = InviaUnoTCP("t/")
             End If

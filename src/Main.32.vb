@@ -60,6 +60,9 @@ Partial Public Class Main
         Timer_Check.Enabled = False
 
         If ImportaAttivo = True Then
+            ' CodaPausata and DataOraImporta are set only when an import was running. If the queue
+            ' was already idle they keep their old values.
+            CodaPausata = True
             ImportaAttivo = False
             lChiudiImporta = True
             ' DoEvents lets the worker's completion be processed on the UI thread, and IsBusy only
@@ -80,9 +83,6 @@ Partial Public Class Main
             FileInStampa = False
             DataOraImporta = Date.Now
 
-            ' CodaPausata and DataOraImporta are set only when an import was running. If the queue
-            ' was already idle they keep their old values.
-            CodaPausata = True
         End If
 
         ' The status label texts are copied into the Salva variables before the link is closed.
@@ -165,6 +165,7 @@ Partial Public Class Main
         Timer_Check.Enabled = False
 
         If ImportaAttivo = True Then
+            CodaPausata = True
             ImportaAttivo = False
             lChiudiImporta = True
             While Importa.IsBusy = True
@@ -178,7 +179,6 @@ Partial Public Class Main
             FileInStampa = False
             DataOraImporta = Date.Now
 
-            CodaPausata = True
         End If
 
         SalvaLabel1 = Label1.Text
@@ -293,6 +293,7 @@ Partial Public Class Main
         Timer_Check.Enabled = False
 
         If ImportaAttivo = True Then
+            CodaPausata = True
             ImportaAttivo = False
             lChiudiImporta = True
             While Importa.IsBusy = True
@@ -306,7 +307,6 @@ Partial Public Class Main
             FileInStampa = False
             DataOraImporta = Date.Now
 
-            CodaPausata = True
         End If
 
         SalvaLabel1 = Label1.Text
@@ -549,6 +549,7 @@ Partial Public Class Main
 
             Timer_Check.Enabled = False
             If ImportaAttivo = True Then
+                CodaPausata = True
                 ImportaAttivo = False
                 lChiudiImporta = True
                 While Importa.IsBusy = True
@@ -562,7 +563,6 @@ Partial Public Class Main
                 FileInStampa = False
                 DataOraImporta = Date.Now
 
-                CodaPausata = True
             End If
 
             SalvaLabel1 = Label1.Text
@@ -639,6 +639,7 @@ Partial Public Class Main
 
             Timer_Check.Enabled = False
             If ImportaAttivo = True Then
+                CodaPausata = True
                 ImportaAttivo = False
                 lChiudiImporta = True
                 While Importa.IsBusy = True
@@ -652,7 +653,6 @@ Partial Public Class Main
                 FileInStampa = False
                 DataOraImporta = Date.Now
 
-                CodaPausata = True
             End If
             ' The password panels are closed only after the import worker has stopped.
             ChiudiPannelliMain()

@@ -189,8 +189,10 @@ Partial Public Class Main
         'Chiudo Spooler e Server UDP se attivi
         Label223.Text = "Chiusura attività di comunicazione in corso..."
         ' Disabled before the workers are stopped. This method never re-enables it, because the
-        ' application closes at the end.
+        ' application closes at the end. The paused queue keeps CheckCodaServer from restarting
+        ' the workers while the closing messages stay open.
         Timer_Check.Enabled = False
+        CodaPausata = True
         If ImportaAttivo Then
             lChiudiImporta = True
             If Importa.IsBusy Then

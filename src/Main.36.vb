@@ -53,6 +53,7 @@ Partial Public Class Main
         ' Importa is cancelled and waited for before any command is sent. DoEvents keeps the form
         ' painting while the worker winds down, and CancelAsync is repeated until IsBusy clears.
         If ImportaAttivo = True Then
+            CodaPausata = True
             ImportaAttivo = False
             lChiudiImporta = True
             If Importa.IsBusy = True Then
@@ -65,7 +66,6 @@ Partial Public Class Main
             End If
             FileInStampa = False
             DataOraImporta = DateTime.Now
-            CodaPausata = True
         End If
 
         Label4.Text = ""
@@ -604,6 +604,7 @@ IgnoraStato:
         Timer_Check.Enabled = False
         ' Same pause as in Button202_Click; CodaPausata records that the queue was stopped here.
         If ImportaAttivo = True Then
+            CodaPausata = True
             ImportaAttivo = False
             lChiudiImporta = True
             If Importa.IsBusy = True Then
@@ -616,7 +617,6 @@ IgnoraStato:
             End If
             FileInStampa = False
             DataOraImporta = DateTime.Now
-            CodaPausata = True
         End If
 
         ' Label texts are kept in the SalvaLabel fields before the form is hidden.

@@ -50,6 +50,9 @@ Partial Public Class Main
         Timer_Check.Enabled = False
 
         If ImportaAttivo = True Then
+            ' CodaPausata makes CheckCodaServer keep resetting DataOraImporta instead of
+            ' restarting the import. Main_VisibleChanged clears it when it restarts the import.
+            CodaPausata = True
             ImportaAttivo = False
             lChiudiImporta = True
             If Importa.IsBusy = True Then
@@ -65,9 +68,6 @@ Partial Public Class Main
             End If
             FileInStampa = False
             DataOraImporta = Date.Now
-            ' CodaPausata makes CheckCodaServer keep resetting DataOraImporta instead of
-            ' restarting the import. Main_VisibleChanged clears it when it restarts the import.
-            CodaPausata = True
         End If
 
         SalvaLabel1 = Label1.Text
@@ -237,6 +237,7 @@ Partial Public Class Main
         Timer_Check.Enabled = False
 
         If ImportaAttivo = True Then
+            CodaPausata = True
             ImportaAttivo = False
             lChiudiImporta = True
             If Importa.IsBusy = True Then
@@ -249,7 +250,6 @@ Partial Public Class Main
             End If
             FileInStampa = False
             DataOraImporta = Date.Now
-            CodaPausata = True
         End If
 
         SalvaLabel1 = Label1.Text

@@ -13,6 +13,9 @@ Public Module Ambiente
     Public ReadOnly Messaggi As New List(Of String)
     ''' <summary>Risposta data ai MsgBox con Sì/No.</summary>
     Public Risposta As MsgBoxResult = MsgBoxResult.Yes
+    ''' <summary>Secondi per cui il prossimo MsgBox resta aperto, come un utente che tarda a rispondere.</summary>
+    Public Tarda As Integer
+    Private apertoDa As DateTime
 
     Public ReadOnly Cartella As String = Path.GetDirectoryName(GetType(Ambiente).Assembly.Location)
     Public ReadOnly Radice As String = Path.GetFullPath(Path.Combine(Cartella, "..", "..", "..", ".."))
@@ -60,6 +63,11 @@ Public Module Ambiente
     Private Sub RispondiMsgBox(sender As Object, e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If f.GetType.Name <> "MessageBoxForm" OrElse Not f.Visible Then Continue For
+            If Tarda > 0 Then
+                If apertoDa = Nothing Then apertoDa = DateTime.Now
+                If (DateTime.Now - apertoDa).TotalSeconds < Tarda Then Continue For
+                Tarda = 0 : apertoDa = Nothing
+            End If
             Dim tipo = f.GetType
             Dim testo = CStr(tipo.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
             Dim pulsanti = CType(tipo.GetField("msgbox_buttons", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), MessageBoxButtons)

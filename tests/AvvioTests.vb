@@ -11,8 +11,10 @@ Public Class AvvioTests
                    Dim m = Global.telreRio.My.MyProject.Forms.Main
                    m.Show()
                    Assert.Equal(" telreRio versione 5.9.8", m.Text)
-                   Assert.True(Attendi(Function() StampanteConnessa AndAlso m.Label2.Text.Trim <> "", 60), "Main non si collega alla stampante")
+                   Dim campo = Function(nome As String) CBool(GetType(Main).GetField(nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(m))
+                   Assert.True(Attendi(Function() StampanteConnessa AndAlso campo("RichiestaDatiIniziali") AndAlso Not campo("RichiestaDatiInCorso"), 60), "Main non legge i dati iniziali della stampante")
                    Assert.Equal(3, CommType)
+                   Assert.NotEqual("", Matricola)
                    Assert.Contains(Matricola, m.Label2.Text)
                End Sub)
     End Sub

@@ -233,6 +233,43 @@ Public Class MainTests
                End Sub)
     End Sub
 
+    <Fact>
+    Public Sub Controllo_del_periodo_inattivo_prima_del_lavoro_vecchio_firmware_su_TCP_DCR_incornicia_t()
+        Pronto()
+        Dim pi = Path.Combine(Cartella, "bravoRix_PI.ini")
+        Esegui(AddressOf FermaMain)
+        AvviaStampante("old")
+        Try
+            Esegui(Sub()
+                       ' Main rilegge bravoRix.ini (TCP_DCR) e la stampante attraverso il tramite, che annota i comandi
+                       ScriviIni(4) : File.WriteAllText(pi, "")
+                       Chiama("LoadParametri")
+                       PortaUDP = PortaTramite()
+                       RileggiStampante()
+                       Assert.True(Attendi(Function() StampanteConnessa AndAlso CBool(Campo("RichiestaDatiIniziali")) AndAlso Not CBool(Campo("RichiestaDatiInCorso")) AndAlso
+                                               Not ModelloNewFW AndAlso ImportaAttivo, 60), "Main non collegato")
+                       Assert.Equal(4, CommType)
+                       SyncLock Comandi
+                           Comandi.Clear()
+                       End SyncLock
+                       Servi("mt_dcr.txt", "3/S/ACQUA//1/1.50/1////0/", "5/1/0////PC//")
+                       Assert.Contains("<ESITO>OK</ESITO>", Response("mt_dcr"))
+                       SyncLock Comandi
+                           Assert.Contains(Comandi, Function(c) c.StartsWith(Chr(2)) AndAlso c.Substring(1).TrimStart("/"c).StartsWith("t/"))
+                           Assert.DoesNotContain(Comandi, Function(c) c.TrimStart("/"c).StartsWith("t/"))
+                       End SyncLock
+                   End Sub)
+        Finally
+            File.Delete(pi)
+            Esegui(Sub()
+                       FermaMain()
+                       ScriviIni(3)
+                       Chiama("LoadParametri")
+                   End Sub)
+        End Try
+        Pronto()
+    End Sub
+
     ' ---------------------------------------------------------------- pannelli e tasti della finestra
 
     <Fact>
@@ -475,6 +512,37 @@ Public Class MainTests
                End Sub)
     End Sub
 
+    <Fact>
+    Public Sub Controllo_coda_non_riavvia_il_server_pausato_dall_apertura_del_Tecnico()
+        Pronto()
+        Dim salvata = PassTecnico
+        Esegui(Sub()
+                   Dim tecnico = Global.telreRio.My.MyProject.Forms.Tecnico
+                   Try
+                       PassTecnico = "prova123" : TecnicoLoggato = False
+                       Premi(M.Button212, Function() M.Panel222.Visible)
+                       M.TextBox801.Text = "prova123"
+                       ' Mentre Button802 attende che Importa si fermi, CheckCodaServer (interrotto: riparte e controlla subito)
+                       ' fa il suo controllo: vede la coda pausata e sposta solo DataOraImporta, senza chiedere il riavvio.
+                       Dim segno As New Date(2000, 1, 1)
+                       M.BeginInvoke(New Action(Sub()
+                                                    GetType(Main).GetField("DataOraImporta", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(M, segno)
+                                                    M.CheckCodaServer.CancelAsync()
+                                                    Attendi(Function() CBool(Campo("RiavviaImporta")) OrElse ImportaAttivo OrElse CDate(Campo("DataOraImporta")) <> segno, 30)
+                                                End Sub))
+                       M.Button802.PerformClick()
+                       Assert.True(tecnico.Visible)
+                       Assert.False(Attendi(Function() ImportaAttivo OrElse M.Timer_Check.Enabled, 3), "server di stampa riavviato col Tecnico aperto")
+                       tecnico.Close()
+                   Finally
+                       PassTecnico = salvata
+                       TecnicoLoggato = False
+                   End Try
+                   Assert.True(Attendi(Function() ImportaAttivo AndAlso Not CBool(Campo("CodaPausata")), 20), "la coda resta pausata")
+               End Sub)
+        Pronto()
+    End Sub
+
     ' ---------------------------------------------------------------- impostazioni salvate, riavvio, icona e uscita
 
     ' Il salvataggio delle impostazioni chiude il programma (End), come l'uscita dal menu dell'icona: questi lavori
@@ -525,7 +593,10 @@ Public Class MainTests
         End SyncLock
     End Sub
 
-    ''' <summary>Primo avvio: Modalità Esecuzione (Button201), Iconizzato, Conferma (Button500): il programma si chiude.</summary>
+    ''' <summary>
+    ''' Primo avvio: Modalità Esecuzione (Button201), Iconizzato, Conferma (Button500): il programma si chiude, anche se
+    ''' l'utente lascia aperto il primo messaggio di chiusura oltre un giro del controllo della coda (30 s).
+    ''' </summary>
     <Fact, Trait("Processo", "figlio")>
     Public Sub Figlio_salva_la_modalita_iconizzata()
         AvviaStampante()
@@ -535,6 +606,7 @@ Public Class MainTests
                    Collegato()
                    Premi(M.Button201, Function() M.Panel211.Visible)
                    M.RadioButton103.Checked = True
+                   Tarda = 35
                    M.Button500.PerformClick()
                End Sub)
         Assert.True(False, "il salvataggio non ha chiuso il programma")
