@@ -192,8 +192,8 @@ Public Class TXlotteria_G100
     ''' <summary>
     ''' One-shot: the timer is disabled at once, so this runs a single time about 300 ms after Load.
     ''' It asks for the last fiscal closure with "i/" and uses it as the upper bound for searches.
-    ''' Only CommType 3 and 4 send anything. Any other type leaves ret False and the start spinner
-    ''' at 0.
+    ''' Only CommType 2, 3 and 4 send anything. Any other type leaves ret False and the start
+    ''' spinner at 0.
     ''' </summary>
     Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
         Timer1.Enabled = False
@@ -206,7 +206,10 @@ Public Class TXlotteria_G100
         My.Application.DoEvents()
         Panel23.Visible = True
 
-        If CommType = 3 Then
+        If CommType = 2 Then
+            ApriUDP()
+            ret = InviaSingleUDP("i/")
+        ElseIf CommType = 3 Then
             ApriTCPIP()
             ret = InviaSingleTCP("i/")
         ElseIf CommType = 4 Then
@@ -990,7 +993,9 @@ Fine:
 
                 NumCH = NumChiusura.ToString.Trim
                 ActionZ = "z/" & NumCH & "/0/4/"
-                If CommType = 3 Then
+                If CommType = 2 Then
+                    timeout = InviaSingleUDP(ActionZ)
+                ElseIf CommType = 3 Then
                     ' timeout holds the send result. True means a reply with status "00", or "52"
                     ' on older firmware, arrived.
                     timeout = InviaSingleTCP(ActionZ)
@@ -1158,7 +1163,9 @@ Fine:
 
                         ActionZ = "z/" & NumCH & "/" & NumTxLot.ToString.Trim & "/4/"
 
-                        If CommType = 3 Then
+                        If CommType = 2 Then
+                            timeout = InviaSingleUDP(ActionZ)
+                        ElseIf CommType = 3 Then
                             timeout = InviaSingleTCP(ActionZ)
                         ElseIf CommType = 4 Then
                             timeout = InviaSingleTCP_DCR(ActionZ)
@@ -2188,7 +2195,9 @@ ErroreRicerca:
             Dim Dati As String = ""
             Dim BufferRX As String = ""
 
-            If CommType = 3 Then
+            If CommType = 2 Then
+                esito = InviaSingleUDP(Comando)
+            ElseIf CommType = 3 Then
                 esito = InviaSingleTCP(Comando)
             ElseIf CommType = 4 Then
                 esito = InviaSingleTCP_DCR(Comando)
@@ -2259,7 +2268,9 @@ ErroreRicerca:
             Dim ErrSalva, ErrSalvaEsito As Boolean
 
             Do While Continua
-                If CommType = 3 Then
+                If CommType = 2 Then
+                    esito = InviaSingleUDP(Comando)
+                ElseIf CommType = 3 Then
                     esito = InviaSingleTCP(Comando)
                 ElseIf CommType = 4 Then
                     esito = InviaSingleTCP_DCR(Comando)
@@ -2267,9 +2278,9 @@ ErroreRicerca:
                 CodiceRisp = RispostaSingleCMD
                 If CodiceRisp.Length > 2 Then CodiceRisp = CodiceRisp.Substring(0, 2)
 
-                If esito = False Then
-                    ' A failed call with "52" is how the stream ends. InviaSingleTCP returns it
-                    ' this way only when ModelloNewFW is True.
+                If esito = False Or CodiceRisp = "52" Then
+                    ' "52" is how the stream ends: a failed call when ModelloNewFW is True, a
+                    ' successful one on older firmware.
                     If CodiceRisp = "52" Then
                         'Fine dati: salvataggio dei file
                         For index = 0 To 19

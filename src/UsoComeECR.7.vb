@@ -185,11 +185,19 @@ Partial Public Class UsoComeECR
     End Sub
 
     ''' <summary>
-    ''' Sends the lottery code typed in TextBox1 with I/code/0/.
+    ''' Sends the lottery code typed in TextBox1 with I/code/0/. A code that is not 8 characters
+    ''' is refused before anything is sent, as in the return/void form.
     ''' </summary>
     Private Sub Button16_Click(sender As Object, e As EventArgs) Handles Button16.Click
         If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
         If LockKey Then Exit Sub
+        If TextBox1.Text.Trim.Length <> 8 Then
+            If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\AVVISO.wav")
+            MsgBox("ATTENZIONE!! Il Codice Lotteria presente sul Documento di Vendita deve essere di 8 caratteri!", MsgBoxStyle.Exclamation, "Avviso")
+            If Not BloccaAudio Then My.Computer.Audio.Stop()
+            TextBox1.Focus()
+            Exit Sub
+        End If
 
         Dim Ok As Boolean = False
         Dim Invio As String = "I/" & TextBox1.Text.Trim & "/0/"

@@ -11,6 +11,7 @@ Public Class DFGETests
 
     Private Const NP As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
     Private Shared fwAttuale As String = ""
+    Private Shared commAttuale As Integer = 3
 
     Private ReadOnly Property M As telreRio.Main
         Get
@@ -27,16 +28,17 @@ Public Class DFGETests
     End Function
 
     ''' <summary>
-    ''' Main mostrato e collegato alla stampante col firmware fw. La prima volta nel giro e a ogni cambio di firmware
-    ''' la stampante riparte dallo stato iniziale e Main la rilegge come all'avvio.
+    ''' Main mostrato e collegato alla stampante col firmware fw, per il collegamento commType. La prima volta nel giro e a
+    ''' ogni cambio di firmware o di collegamento la stampante riparte dallo stato iniziale e Main la rilegge come
+    ''' all'avvio (un altro collegamento dopo aver riletto bravoRix.ini).
     ''' </summary>
-    Private Sub Pronto(Optional fw As String = "new")
+    Private Sub Pronto(Optional fw As String = "new", Optional commType As Integer = 3)
         Dim collegato As Boolean
         PortaUDP = Porta
         Esegui(Sub() collegato = M.Visible AndAlso StampanteConnessa)
-        If Not collegato OrElse fw <> fwAttuale Then
+        If Not collegato OrElse fw <> fwAttuale OrElse commType <> commAttuale Then
             If collegato Then Esegui(AddressOf FermaMain)
-            FermaStampante() : AvviaStampante(fw) : ScriviIni(3)
+            FermaStampante() : AvviaStampante(fw) : ScriviIni(commType)
             For i = 1 To 150        ' Main non riprova se la stampante non risponde ancora
                 Try
                     Using c As New TcpClient("127.0.0.1", Porta)
@@ -47,11 +49,15 @@ Public Class DFGETests
                 End Try
             Next
             Esegui(Sub()
+                       If M.Visible AndAlso commType <> commAttuale Then      ' come all'avvio: nessun collegamento, poi quello del nuovo tipo
+                           GetType(telreRio.Main).GetMethod("LoadParametri", NP).Invoke(M, Nothing)
+                           StampanteConnessa = False
+                       End If
                        If M.Visible Then RileggiStampante() Else M.Show()
                        Assert.True(Attendi(Function() M.Visible AndAlso StampanteConnessa AndAlso Campo("RichiestaDatiIniziali") AndAlso
                                                Not Campo("RichiestaDatiInCorso") AndAlso ModelloNewFW = (fw = "new"), 60), "Main non si collega")
                    End Sub)
-            fwAttuale = fw
+            fwAttuale = fw : commAttuale = commType
         End If
         Messaggi.Clear() : Risposta = MsgBoxResult.Yes
     End Sub
@@ -65,7 +71,7 @@ Public Class DFGETests
                    Next
                    Assert.True(Attendi(Function() M.Visible AndAlso StampanteConnessa, 30), "Main non torna")
                End Sub)
-        If fwAttuale <> "new" Then Pronto()
+        If fwAttuale <> "new" OrElse commAttuale <> 3 Then Pronto()
     End Sub
 
     ''' <summary>Preme il tasto di Main (di nuovo, se Main è occupato a leggere la stampante o a stampare) finché la finestra si apre.</summary>
@@ -413,6 +419,35 @@ Public Class DFGETests
                    Assert.Contains("<Esito>AC</Esito>", File.ReadAllText(Path.Combine(cartellaXml, "lotteria_DCL10_1_01_Esito_" & d1 & ".xml")))
                    Assert.Contains("<Progressivo>3</Progressivo>", File.ReadAllText(Path.Combine(cartellaXml, "lotteria_DCL10_3_01_NOTX_" & d3 & ".xml")))
                End Sub)
+    End Sub
+
+    ''' <summary>Scarica il file della riga scelta dopo la ricerca di tutti i file: il messaggio di successo e il file salvato.</summary>
+    Private Shared Sub Scarica(l As TXlotteria_G100, riga As Integer, nome As String)
+        Dim cartellaXml = Path.Combine(Cartella, "XML_Lotteria", Matricola)
+        If Directory.Exists(cartellaXml) Then Directory.Delete(cartellaXml, True)
+        Cerca(l, l.RadioButton3)
+        Assert.Equal({"1", "2", "3"}, Righe(l).Select(Function(r) r.Split(";"c)(0)))
+        l.DataGridView1.CurrentCell = l.DataGridView1(0, riga)
+        Messaggi.Clear()
+        l.Button1.PerformClick()
+        Assert.Contains("eseguito con successo", Messaggi.Last)
+        Assert.Contains("<Progressivo>" & (riga + 1) & "</Progressivo>", File.ReadAllText(Path.Combine(cartellaXml, nome)))
+    End Sub
+
+    <Fact>
+    Public Sub Lotteria_via_UDP_legge_l_ultima_chiusura_cerca_e_scarica()
+        Pronto(commType:=2)
+        Esegui(Sub()
+                   Dim l = ApriLotteria()
+                   Assert.Equal({3D, 3D}, {l.NumericUpDown4.Value, l.NumericUpDown1.Value})
+                   Scarica(l, 2, "lotteria_DCL10_3_01_NOTX_" & Date.Today.AddDays(-1).ToString("yyyy-MM-dd") & ".xml")
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Lotteria_vecchio_firmware_scarica_il_file_fino_al_52()
+        Pronto("old")
+        Esegui(Sub() Scarica(ApriLotteria(), 0, "lotteria_DCL10_1_01_TX_" & Date.Today.AddDays(-3).ToString("yyyy-MM-dd") & ".xml"))
     End Sub
 
     <Fact>

@@ -396,6 +396,14 @@ Public Class UsoComeECRTests
                    Assert.Empty(Messaggi)
                    Assert.True(u.Panel7.Visible AndAlso u.Label29.Visible)
                    Assert.Equal({"Inserisci Codice Lotteria", "Codice Cliente Lotteria", "8"}, {u.Label4.Text, u.Label3.Text, u.TextBox1.MaxLength.ToString})
+                   Inviati()
+                   For Each codice In {"", "ABC"}        ' vuoto o non di 8 caratteri: rifiutato, nulla parte
+                       u.TextBox1.Text = codice
+                       u.Button16.PerformClick()
+                   Next
+                   Assert.Equal(Enumerable.Repeat("ATTENZIONE!! Il Codice Lotteria presente sul Documento di Vendita deve essere di 8 caratteri!", 2), Messaggi)
+                   Assert.Empty(Inviati())
+                   Messaggi.Clear()
                    Guasti("I/") = "01/00/00/"
                    u.TextBox1.Text = "ABCD1234"
                    u.Button16.PerformClick()
