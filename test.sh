@@ -14,8 +14,11 @@ OUT=tests/bin/Debug/net48
 cp -r ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/. $OUT/
 cp stubs/TXcurl/TXcurl.bat $OUT/ 2>/dev/null && chmod +x $OUT/TXcurl.bat || true
 if [ -z "${DISPLAY:-}" ]; then
-  Xvfb :97 -screen 0 1280x1024x24 >/dev/null 2>&1 & XV=$!; trap 'kill $XV' EXIT; export DISPLAY=:97
-  for i in $(seq 100); do [ -S /tmp/.X11-unix/X97 ] && break; sleep 0.1; done     # slower on a loaded machine
+  # Xvfb takes a free display and writes its number once it accepts connections (later on a loaded machine).
+  rm -f $OUT/display
+  Xvfb -displayfd 3 -screen 0 1280x1024x24 3>$OUT/display >/dev/null 2>&1 & XV=$!; trap 'kill $XV' EXIT
+  for i in $(seq 300); do [ -s $OUT/display ] && break; sleep 0.1; done
+  export DISPLAY=:$(cat $OUT/display)
 fi
 # A stand-in printer left by an earlier run would hold the tests' port.
 pkill -f "StampanteRT.exe --porta ${TEST_PORTA:-9201}" || true
