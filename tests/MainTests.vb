@@ -245,6 +245,8 @@ Public Class MainTests
                        ScriviIni(4) : File.WriteAllText(pi, "")
                        Chiama("LoadParametri")
                        PortaUDP = PortaTramite()
+                       ' chiude il collegamento diretto che Timer_Check può aver riaperto mentre la sostitutiva ripartiva
+                       FermaMain()
                        RileggiStampante()
                        Assert.True(Attendi(Function() StampanteConnessa AndAlso CBool(Campo("RichiestaDatiIniziali")) AndAlso Not CBool(Campo("RichiestaDatiInCorso")) AndAlso
                                                Not ModelloNewFW AndAlso ImportaAttivo, 60), "Main non collegato")
