@@ -47,12 +47,21 @@ Partial Public Class DFGE
             ' With the open day chosen, UtilitaZ stays 0. That selects the open-day branch below.
             If RadioButton3.Checked = False Then
 
-                ' Non-numeric text throws FormatException. A value above Integer.MaxValue throws
-                ' OverflowException when the Int64 is narrowed to UtilitaZ.
-                UtilitaZ = Convert.ToInt64(TextBox2.Text)
+                ' Non-numeric text or a value outside the Integer range is rejected with a warning.
+                If Not Integer.TryParse(TextBox2.Text, UtilitaZ) Then
+                    If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\AVVISO.wav")
+                    MsgBox("ATTENZIONE!! Inserire il numero della Chiusura Giornaliera!", MsgBoxStyle.Exclamation, "Avviso")
+                    If BloccaAudio = False Then My.Computer.Audio.Stop()
+                    TextBox2.Focus() : Return
+                End If
 
             End If
-            UtilitaD = Convert.ToInt64(TextBox1.Text)
+            If Not Integer.TryParse(TextBox1.Text, UtilitaD) Then
+                If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\AVVISO.wav")
+                MsgBox("ATTENZIONE!! Inserire il numero del Documento!", MsgBoxStyle.Exclamation, "Avviso")
+                If BloccaAudio = False Then My.Computer.Audio.Stop()
+                TextBox1.Focus() : Return
+            End If
 
             ' A closure number of 0 typed in for a closed day also lands in the open-day branch.
             If UtilitaZ > 0 Then        'g.chiusa precisa e doc ns.
