@@ -619,12 +619,13 @@ Partial Public Class DFGE
                     End If
                 End If
             Catch ex As Exception
+                GoTo seguerrore
             End Try
             Exit While
         End While
         ' blnErr is set only when the stream cannot be written, and that path clears
-        ' RispostaSingleCMD. An exception caught above leaves blnErr False, so the call returns
-        ' False and RispostaSingleCMD keeps its previous value.
+        ' RispostaSingleCMD. An exception caught above closes the connection through seguerrore
+        ' and also clears RispostaSingleCMD.
         If blnErr Then GoTo uscita
         Exit Function
 seguerrore:
@@ -855,6 +856,7 @@ uscita:
                     End If
                 End If
             Catch ex As Exception
+                GoTo seguerrore
             End Try
             Exit While
         End While
