@@ -491,7 +491,7 @@ COMPONI:
         If RadioButton3.Checked = True Then
             DateTimePicker1.Enabled = False
             DateTimePicker2.Enabled = False
-            Label3.Enabled = False
+            Label5.Enabled = False
             NumericUpDown4.Enabled = False
             ' The day-open search uses no closure number or dates; the box only shows the mode.
             TextBox2.Text = "DAY OPEN"
