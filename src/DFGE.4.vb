@@ -60,7 +60,7 @@ Partial Public Class DFGE
             Rispostabuffer = RispostaSingleCMD
             ' A failed reply beginning with "31" still goes on to the download, but with
             ' richiestaOK False. The command is then built without the receipt fields.
-            If Rispostabuffer.Substring(0, 2) = "31" Then GoTo richiestaok2
+            If Rispostabuffer.StartsWith("31") Then GoTo richiestaok2
             GoTo Chiuso
         Else
             richiestaOK = True
@@ -230,7 +230,7 @@ Richiestaok2:
             ks = ks + 1
         End While
 ' Reached only after a 52 or 51 reply. The file is overwritten on every run. If the write fails,
-' the exception is caught, nothing is shown and lErrore stays False.
+' the error is shown; the data read stays on screen.
 Chiusura:
         Dim percorso As String
         percorso = AppPath & "\LetturaDFGE.txt"
@@ -241,7 +241,7 @@ Chiusura:
                 outputFile.Close()
             End Using
         Catch ex As Exception
-
+            MsgBox("ATTENZIONE!! Errore durante il salvataggio dei dati della Chiusura Fiscale! " & ex.Message, MsgBoxStyle.Critical, "Avviso")
         End Try
         Label222.Text = ""
         Panel23.Visible = False
@@ -305,7 +305,7 @@ Chiuso:
         richiestaOK = False
         If esito = False Then
             Rispostabuffer = RispostaSingleCMD
-            If Rispostabuffer.Substring(0, 2) = "31" Then GoTo richiestaok2
+            If Rispostabuffer.StartsWith("31") Then GoTo richiestaok2
             GoTo Chiuso
         Else
             richiestaOK = True
