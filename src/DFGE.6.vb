@@ -199,6 +199,7 @@ Partial Public Class DFGE
 
             'Scompongo i dati ricevuti
             r = Me.RispostaSingleCMD
+            If r.Length < 9 Then GoTo ErroreRichiesta
             r = r.Substring(9)
             ' Everything after the last "/" is cut off, and "||" is added so the final record ends
             ' like the others. Example: "A||B/x" becomes "A||B||", which buffers lines A and B.
