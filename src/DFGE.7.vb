@@ -61,7 +61,7 @@ Partial Public Class DFGE
             ' InStr is 1-based and points at the CR before the tag, so Substring(num1 + 1) starts
             ' exactly on the tag. For "AB" & vbCrLf & "26|..." InStr gives 3 and Substring(4)
             ' begins at "26|".
-            If stringadati.Substring(0, 3) <> "26|" Then
+            If Not stringadati.StartsWith("26|", StringComparison.Ordinal) Then
                 num1 = InStr(1, stringadati, vbCrLf & "26|")
                 If num1 = 0 Then
                     terminare = False
@@ -92,12 +92,12 @@ Partial Public Class DFGE
                     rifreport = stringadati.Substring(0, num1 + 1)
                     ' A following 26| line is left unread so the next outer pass starts on it
                     ' without searching. Any other line is consumed whether or not it is kept.
-                    If rifreport.Substring(0, 3) <> "26|" Then
+                    If Not rifreport.StartsWith("26|", StringComparison.Ordinal) Then
                         stringadati = stringadati.Substring(num1 + 1)
                     End If
-                    If rifreport.Substring(0, 3) = "29|" Then
+                    If rifreport.StartsWith("29|", StringComparison.Ordinal) Then
                         rifxt = rifxt & rifreport
-                    ElseIf rifreport.Substring(0, 3) = "27|" Then
+                    ElseIf rifreport.StartsWith("27|", StringComparison.Ordinal) Then
                         rifxt = rifxt & rifreport
                     Else
                         proceed = False
@@ -181,7 +181,7 @@ fineC: End While
                 terminare = False
                 GoTo fineS
             End If
-            If stringadati.Substring(0, 3) <> "23|" Then
+            If Not stringadati.StartsWith("23|", StringComparison.Ordinal) Then
                 num1 = InStr(1, stringadati, vbCrLf & "23|")
                 If num1 = 0 Then
                     terminare = False
