@@ -231,16 +231,16 @@ Partial Public Class DFGE
         End While
         ' DocIni is False only while the last group is still open. If no line was usable,
         ' TipoDocFineI is still Nothing, neither branch runs and nothing is closed. This
-        ' closing tag uses ZnumFineI and NDocI of the last line read, not the values saved in
-        ' ZnumFineF and NDocIFineF.
+        ' closing tag uses the NDocIFineF value saved when the group was opened, with the
+        ' shared ZnumFineI.
         If DocIni = False Then
             If TipoDocFineI = "1" Then
                 'SCONTRINI
-                BufferTAG += "[FINE S " + ZnumFineI.ToString.Trim + "|" + NDocI.ToString.Trim + "]" + vbCrLf
+                BufferTAG += "[FINE S " + ZnumFineI.ToString.Trim + "|" + NDocIFineF.ToString.Trim + "]" + vbCrLf
                 If RadioButton3.Checked = True Then
                     shortDatoI = "Scontrino: " + ZnumFineI.ToString.Trim + " - DAY OPEN"
                 Else
-                    shortDatoI = "Scontrino: " + ZnumFineI.ToString.Trim + " - Chiusura " + NDocI.ToString.Trim
+                    shortDatoI = "Scontrino: " + ZnumFineI.ToString.Trim + " - Chiusura " + NDocIFineF.ToString.Trim
                 End If
 
                 DatoTrovato = False
@@ -257,16 +257,16 @@ Partial Public Class DFGE
                     If RadioButton3.Checked = True Then
                         ListBox2.Items.Add("Scontrino: " + ZnumFineI.ToString.Trim + " - DAY OPEN")
                     Else
-                        ListBox2.Items.Add("Scontrino: " + ZnumFineI.ToString.Trim + " - Chiusura " + NDocI.ToString.Trim)
+                        ListBox2.Items.Add("Scontrino: " + ZnumFineI.ToString.Trim + " - Chiusura " + NDocIFineF.ToString.Trim)
                     End If
                     ListBox3.Items.Add(ZnumFineI.ToString.Trim)
-                    ListBox4.Items.Add(NDocI.ToString.Trim)
+                    ListBox4.Items.Add(NDocIFineF.ToString.Trim)
                 End If
             Else
                 If TipoDocFineI = "4" Then
                     'Devo chiudere la fattura
-                    BufferTAG += "[FINE C " + NDocI.ToString.Trim + "|" + ZnumFineI.ToString.Trim + "]" + vbCrLf
-                    shortDatoI = "Chiusura Giornaliera: " + NDocI.ToString.Trim + " - Documento: " + ZnumFineI.ToString.Trim
+                    BufferTAG += "[FINE C " + NDocIFineF.ToString.Trim + "|" + ZnumFineI.ToString.Trim + "]" + vbCrLf
+                    shortDatoI = "Chiusura Giornaliera: " + NDocIFineF.ToString.Trim + " - Documento: " + ZnumFineI.ToString.Trim
                     'cerco il nuovo dato nella lista e lo aggiungo se non esiste
                     DatoTrovato = False
                     If ListBox2.Items.Count > 0 Then
@@ -279,9 +279,9 @@ Partial Public Class DFGE
                     End If
 
                     If DatoTrovato = False Then
-                        ListBox2.Items.Add("Chiusura Giornaliera: " + NDocI.ToString.Trim + " - Documento: " + ZnumFineI.ToString.Trim)
+                        ListBox2.Items.Add("Chiusura Giornaliera: " + NDocIFineF.ToString.Trim + " - Documento: " + ZnumFineI.ToString.Trim)
                         ListBox3.Items.Add(ZnumFineI.ToString.Trim)
-                        ListBox4.Items.Add(NDocI.ToString.Trim)
+                        ListBox4.Items.Add(NDocIFineF.ToString.Trim)
                     End If
                 End If
             End If
