@@ -52,11 +52,22 @@ Partial Public Class DFGE
 
                     Dim mMDO As Integer = 0
                     Dim mDOC As Integer = 0
-                    ' The text holds only digits, but a value above Integer.MaxValue throws an
-                    ' OverflowException when it is stored in these Integer variables. With
-                    ' RadioButton3 checked, mMDO stays 0.
-                    If Not RadioButton3.Checked Then mMDO = Convert.ToInt64(TextBox2.Text)
-                    mDOC = Convert.ToInt64(TextBox1.Text)
+                    ' The text holds only digits; a value above Integer.MaxValue is rejected with a
+                    ' warning. With RadioButton3 checked, mMDO stays 0.
+                    If Not RadioButton3.Checked AndAlso Not Integer.TryParse(TextBox2.Text, mMDO) Then
+                        If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\AVVISO.wav")
+                        MsgBox("ATTENZIONE!! Inserire il numero della Chiusura Giornaliera!", MsgBoxStyle.Exclamation, "Avviso")
+                        If Not BloccaAudio Then My.Computer.Audio.Stop()
+                        TextBox2.Focus()
+                        Exit Sub
+                    End If
+                    If Not Integer.TryParse(TextBox1.Text, mDOC) Then
+                        If Not BloccaAudio Then My.Computer.Audio.Play(AppPath & "\audio\AVVISO.wav")
+                        MsgBox("ATTENZIONE!! Inserire il numero del Documento!", MsgBoxStyle.Exclamation, "Avviso")
+                        If Not BloccaAudio Then My.Computer.Audio.Stop()
+                        TextBox1.Focus()
+                        Exit Sub
+                    End If
 
                     ' A closure number of 0 also lands in the open-day branch, even when
                     ' RadioButton1 or RadioButton2 is checked.
@@ -178,7 +189,7 @@ Partial Public Class DFGE
     End Sub
 
     ''' <summary>
-    ''' Sets lRitorno to True when the last character is not an ASCII digit (48 to 57) and warns the
+    ''' Sets lRitorno to True when any character is not an ASCII digit (48 to 57) and warns the
     ''' user. An empty or blank value passes.
     ''' </summary>
     Private Sub CheckNum(ByVal dato As String)
@@ -189,15 +200,16 @@ Partial Public Class DFGE
 
         If dato.Length > 0 Then
 
-            ' Only the last character is tested, so this check relies on the text growing one
-            ' keystroke at a time.
-            If Asc(dato.Substring(dato.Length - 1, 1)) < 48 Then
-                lRitorno = True
+            ' Every character is tested, so pasted text is checked as well.
+            For Each c As Char In dato
+                If Asc(c) < 48 Then
+                    lRitorno = True
 
-            ElseIf Asc(dato.Substring(dato.Length - 1, 1)) > 57 Then
-                lRitorno = True
+                ElseIf Asc(c) > 57 Then
+                    lRitorno = True
 
-            End If
+                End If
+            Next
 
         End If
 
