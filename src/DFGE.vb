@@ -357,6 +357,15 @@ Partial Public Class DFGE
                 cnt += 1
             Loop Until cnt > 2
 
+            If [cStr].Length = 0 Then
+                NumericUpDown4.Value = 0
+                ChiusuraMax = 0
+                Label222.Text = ""
+                Panel23.Visible = False
+                Cursor = Cursors.Default
+                Exit Sub
+            End If
+
             ChiusuraMax = Convert.ToInt32([cStr])
 
             Label4.Text = "Ultima Chiusura Fiscale numero " & [cStr] & " del " & DataChiusura & " ore " & OraChiusura
