@@ -119,11 +119,11 @@ Partial Public Class Main
 
                                 ContatoreBytes = StringaRx.Length
 
-                                ' A first read of fewer than 8 characters counts as "not
-                                ' connected". No further read is tried, so a reply that arrives in
-                                ' pieces is dropped and the connection is left open.
+                                ' Fewer than 8 characters so far means the reply is still
+                                ' arriving, so the loop keeps reading and appending until the
+                                ' reply is complete or the timeout expires.
                                 If ContatoreBytes < 8 Then
-                                    GoTo riprovaTCPIP
+                                    Continue Do
                                 End If
 
                                 ' The first two characters are the result code. Only "00" is a
@@ -833,7 +833,7 @@ EventoErroreTcp:
 
         End Try
 
-' Reached on a short reply, on a timeout with no retries left, when the wrappers cannot be
+' Reached on a timeout with no retries left, when the wrappers cannot be
 ' created, or on the "06" prefix toggle. In these cases the connection stays open. EventoErroreTcp
 ' also falls through to here.
 riprovaTCPIP:
