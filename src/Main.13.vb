@@ -134,16 +134,16 @@ Partial Public Class Main
 
                 Dim sdBuf() As Byte = System.Text.Encoding.Default.GetBytes(Comando)
 
-                ' Any exception ends the step with no retry and leaves ContinuaInit as it was,
-                ' e.g. Convert failing on a field. The values that step would set keep their reset
+                ' Any exception ends the step with no retry and clears ContinuaInit, e.g.
+                ' Convert failing on a field. The values that step would set keep their reset
                 ' values.
                 Try
                     ' Connect sets the default remote endpoint, so Send can omit the address. A
                     ' connected UDP socket receives datagrams only from that endpoint.
                     RXUdpClient.Connect(IPprint, PortaUDP)
 
-                    ' This handshake has no retry count. It repeats CAN/ENQ after NAK, ERR or a
-                    ' timeout, and leaves only when another reply arrives in time.
+                    ' This handshake repeats CAN/ENQ after NAK or ERR, and after a timeout while
+                    ' nTentativi allows, and leaves when another reply arrives in time.
                     Do
                         Delay = 0
                         ComandoElaborato = False
@@ -188,6 +188,12 @@ Partial Public Class Main
                             ComandoElaborato = False
                             If OrCompattoVerboso > 0 Then ScriviLog(9, "     Timeout Risposta a ENQ! Riprovo a inviare CAN e ENQ", "", 0)
                             RispostaUDP = ""
+                            If nTentativi > 1 Then
+                                nTentativi -= 1
+                            Else
+                                ContinuaInit = False
+                                Continue For
+                            End If
                         Else
                             Exit Do
                         End If
@@ -277,9 +283,11 @@ Partial Public Class Main
                         If OrCompattoVerboso > 0 Then ScriviLog(9, "            Busy: NO, Fine Carta: NO, Sportello: CHIUSO, Display: CONNESSO, Errore grave: NO", "", 0)
 
                         ' Data fields start at index 9. On a reply of 9 characters or fewer,
-                        ' cCampoDato still holds the remainder from the previous step.
+                        ' cCampoDato is left empty.
                         If cRisposta.Length > 9 Then
                             cCampoDato = cRisposta.Substring(9)
+                        Else
+                            cCampoDato = ""
                         End If
 
                         ' Fields are '/'-terminated, and each one read is cut off the front.
@@ -512,6 +520,7 @@ Partial Public Class Main
                     End If
 
                 Catch ex As Exception
+                    ContinuaInit = False
                 End Try
             End If
         Next
