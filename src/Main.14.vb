@@ -121,7 +121,6 @@ Partial Public Class Main
                 ScriviLog(9, Comando, "", 0)
             End If
 
-            strCount = 3
             TimeoutRx = False
             tn = 0
             lSpento = False
@@ -174,19 +173,19 @@ Partial Public Class Main
                         Loop
 
                         If TimeoutRx Then
-                            ' strCount is reset to 3 before every command, so a timeout always
-                            ' lands in this branch. The command is not resent, and the jump moves
-                            ' on to the next indice.
+                            ' strCount is reset to 3 once a command is answered, so a command is
+                            ' resent up to three times after a timeout; after a give-up the next
+                            ' timeout gives up at once, as in the UDP request.
                             If strCount > 0 Then
                                 strCount = strCount - 1
                                 Thread.Sleep(50)
+                                indice = indice - 1
                                 GoTo ReadTimeoutReached
                             Else
                                 If OrCompattoVerboso > 0 Then
                                     ScriviLog(9, "     Timeout Risposta a comando! Elaboro comando successivo", "", 0)
                                 End If
                                 lRispostaDDP = False
-                                Exit Sub
 
                             End If
 
@@ -194,6 +193,7 @@ Partial Public Class Main
                             If OrCompattoVerboso > 0 Then
                                 ScriviLog(9, "     Ricevuto messaggio :" & Prompt, "", 0)
                             End If
+                            strCount = 3
 
                             Select Case Prompt.Substring(0, 2)
                                 Case "00"
@@ -565,7 +565,7 @@ ReadTimeoutReached:
         End Try
 
 
-        ' lRispostaDDP is cleared only when Case Else has used up TentativiRisposta.
+        ' lRispostaDDP is cleared when Case Else has used up TentativiRisposta or a command timed out.
         If lRispostaDDP Then
             If OrCompattoVerboso > 0 Then
                 ScriviLog(1, "Richiesta Dati Iniziali eseguita con successo!", "", 2)
