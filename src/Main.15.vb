@@ -90,14 +90,14 @@ Partial Public Class Main
                 If RXbufferUDP.Substring(0, 1) = cACK Then
                     RispostaUDP = "ACK"
                     WaitRispostaUDP = False
+                    ' After a lone ACK the worker keeps waiting for the next packet. Any text
+                    ' after the ACK goes on to the reply check below.
                     If RXbufferUDP.Length = 1 Then
                         RXbufferUDP = ""
+                        Continue Do
                     Else
                         RXbufferUDP = RXbufferUDP.Substring(1)
                     End If
-                    ' After an ACK the worker keeps waiting for the next packet. Receive
-                    ' overwrites the buffer when it arrives.
-                    Continue Do
                 ElseIf RXbufferUDP.Substring(0, 1) = cNAK Then 'solo al primo carattere
                     RispostaUDP = "NAK"
                     WaitRispostaUDP = False
