@@ -134,6 +134,7 @@ Partial Public Class Main
                         If CmdAnnulloComp.Substring(0, 2) = "5/" Then
                             CmdAnnulloComp = CmdAnnulloComp.Substring(2)
                             PuntoVirgola = CmdAnnulloComp.IndexOf("/")
+                            If PuntoVirgola = -1 Then PuntoVirgola = CmdAnnulloComp.Length
                             aPnt = Convert.ToInt32(CmdAnnulloComp.Substring(0, PuntoVirgola))
                             If aPOS(aPnt - 1) = 1 Then
                                 TimeoutRisposta = 130000
@@ -152,8 +153,8 @@ Partial Public Class Main
                 Dim cBuffer As Byte() = System.Text.Encoding.Default.GetBytes(LastComando)
 
                 ' Any exception from here on, including a status field that is not hex, is
-                ' swallowed by the Catch at the end. The pass then goes on to the next line with
-                ' no retry.
+                ' logged by the Catch at the end, which marks the result NON OK. The pass then
+                ' goes on to the next line with no retry.
                 Try
                     If SerialPort1.IsOpen = False Then ApriCOM()
 
@@ -580,7 +581,7 @@ Partial Public Class Main
                                                 ScriviInTAG(14, Risposta_act)
                                             End If
                                         End If
-                                    ElseIf ModelloNewFW And ScontrinoCMD.Substring(0, 4) = "0/4/" Then
+                                    ElseIf ModelloNewFW AndAlso ScontrinoCMD.Length >= 4 AndAlso ScontrinoCMD.Substring(0, 4) = "0/4/" Then
                                         If FileResponse = 1 Then
                                             ScriviInTAG(20, Risposta_act)
                                         End If
@@ -1055,7 +1056,8 @@ Partial Public Class Main
                         End If
                     End If
                 Catch ex As Exception
-
+                    If OrCompattoVerboso > 0 Then ScriviLog(9, "     Errore su invio comando riga " & (riga_nr + 1).ToString.Trim & ": " & ex.Message, "", 2)
+                    ScontrinoCorrottoPC = False
                 End Try
             End If
 NextRiga_InviaComandiRS232:
