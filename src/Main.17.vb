@@ -599,7 +599,7 @@ Partial Public Class Main
                             If FineCartaAnnullo = 1 Then
                                 Dim ris As Integer = 0
                                 ' fiscalstatus must be two hex digits; any other text raises an
-                                ' exception, and the outer Catch turns that into an early return.
+                                ' exception, and the outer Catch then ends the run as "NON OK".
                                 ' The subtractions strip bits 7 down to 3, so the test below reads
                                 ' bit 2 alone. Example: "2C" is 44, minus 32 and 8 leaves 4, which
                                 ' arms the cancel; "0B" is 11, minus 8 leaves 3, which does not.
@@ -921,7 +921,9 @@ Partial Public Class Main
                     End If
 
                 Catch ex As Exception
-                    Return
+                    If OrCompattoVerboso > 0 Then ScriviLog(9, "     Errore in invio/ricezione comando: " + ex.Message, "", 2)
+                    Corretto_LBT09 = False
+                    Exit For
                 End Try
             End If
         Next
