@@ -133,12 +133,14 @@ Partial Public Class Main
                         If riga_singola.Substring(0, 2) = "5/" Then
                             riga_singola = riga_singola.Substring(2)
                             st = riga_singola.IndexOf("/")
-                            DevId = Convert.ToInt32(riga_singola.Substring(0, st))
-                            ' With the new firmware, a "5/<DevId>/" command to a device
-                            ' flagged 1 in aPOS gets 130000 ms (130 s) to answer. The override
-                            ' lasts for this one wait, because timeoutmax is reset right after
-                            ' it.
-                            If aPOS(DevId - 1) = 1 Then timeoutmax = 130000
+                            If st = -1 Then st = riga_singola.Length
+                            If st > 0 AndAlso Integer.TryParse(riga_singola.Substring(0, st), DevId) AndAlso DevId > 0 Then
+                                ' With the new firmware, a "5/<DevId>/" command to a device
+                                ' flagged 1 in aPOS gets 130000 ms (130 s) to answer. The override
+                                ' lasts for this one wait, because timeoutmax is reset right after
+                                ' it.
+                                If aPOS(DevId - 1) = 1 Then timeoutmax = 130000
+                            End If
                         End If
                     End If
                 End If
@@ -147,13 +149,12 @@ Partial Public Class Main
                 timeoutattual = 0
                 comprendierror = False
                 received = False
-                nummaxriprova = 3
                 ReplyTcpIP = ""
                 lettoantistorico = ""
 
-                ' Any exception in this block ends up in the empty catch below, including a
-                ' failed hex parse or DevId conversion. Execution then continues at Next i
-                ' with no retry or check queued.
+                ' Any exception in this block ends up in the catch below, including a failed
+                ' hex parse. It is logged and marks the receipt as not OK; execution then
+                ' continues at Next i.
                 Try
 
                     If netstream.CanWrite Then
@@ -183,6 +184,7 @@ Partial Public Class Main
                                     lettoantistorico = lettoantistorico & System.Text.Encoding.Default.GetString(readbuffer, 0, CInt(byteslette))
                                     ReplyTcpIP = lettoantistorico
                                     received = True
+                                    nummaxriprova = 3
                                 End If
                                 Threading.Thread.Sleep(10)
                                 timeoutattual += 10
@@ -358,7 +360,7 @@ Partial Public Class Main
                                             If FileResponse = 1 Then ScriviInTAG(2, lincomp)
                                         ElseIf ComandoTcp.Length = 4 And ComandoTcp = "0/2/" Then
                                             If FileResponse = 1 Then ScriviInTAG(15, lincomp)
-                                        ElseIf ComandoTcp.Length = 7 Then
+                                        ElseIf ComandoTcp.Length = 7 AndAlso ComandoTcp.Substring(0, 4) = "0/2/" Then
                                             If ComandoTcp.Substring(0, 4) = "0/2/" Then
                                                 If Not ModelloNewFW Then
                                                     If FileResponse = 1 Then ScriviInTAG(16, lincomp)
@@ -904,8 +906,8 @@ Partial Public Class Main
                         GoTo fine_file
                     End If
                 Catch ex As Exception
-
-
+                    scontrinooK = False
+                    If OrCompattoVerboso > 0 Then ScriviLog(9, "     Errore su comando: " & ex.Message, "", 0)
                 End Try
 
             End If
