@@ -186,13 +186,12 @@ Partial Public Class Main
                 TimeCounter = 0
                 In_ErroreTCP = False
                 STX_ETX_ricevuto = False
-                ' The retry count and the receive buffers are reset for every send, including
-                ' resends of the same row.
-                nr_tentativi_su_timeout = 3
+                ' The receive buffers are reset for every send, including resends of the same
+                ' row. The retry count is reset only when a reply arrives.
                 rRx = ""
                 strRx = ""
-                ' Any exception during send, receive or parsing is swallowed by the empty Catch,
-                ' and the loop continues with the next row.
+                ' Any exception during send, receive or parsing is logged and marks the receipt
+                ' as not OK, and the loop continues with the next row.
                 Try
                     If netstream.CanWrite Then
                         If OrCompattoVerboso > 0 Then
@@ -295,6 +294,7 @@ Partial Public Class Main
                                     Exit Sub
                                 End If
                             End If
+                            nr_tentativi_su_timeout = 3
                             If OrCompattoVerboso > 0 Then
                                 ScriviLog(9, "     Ricevuto messaggio :" & rRx, "", 0)
                             End If
@@ -573,7 +573,7 @@ Partial Public Class Main
                                                 ScriviInTAG(14, Tre)
                                             End If
                                         End If
-                                    ElseIf ModelloNewFW And ComandoAttuale.Substring(0, 4) = "0/4/" Then
+                                    ElseIf ModelloNewFW AndAlso ComandoAttuale.StartsWith("0/4/", StringComparison.Ordinal) Then
                                         If FileResponse = 1 Then
                                             ScriviInTAG(20, Tre)
                                         End If
@@ -1209,6 +1209,10 @@ Partial Public Class Main
                     End If
 
                 Catch exTCP As Exception
+                    ScontrinoOk = False
+                    If OrCompattoVerboso > 0 Then
+                        ScriviLog(9, "     Errore su comando: " & exTCP.Message, "", 0)
+                    End If
                 End Try
 
             End If
