@@ -19,8 +19,8 @@ Partial Public Class Main
             ' endpoint.
             RXUdpClient.Connect(IPprint, PortaUDP)
 
-            ' The enquiry phase has no attempt limit: a NAK, an ERR or a timeout all start the
-            ' handshake again after 50 ms, so this phase never returns False by itself.
+            ' In the enquiry phase a NAK or an ERR starts the handshake again after 50 ms, while a
+            ' timeout makes the method return False.
             Do
                 TempoPassato = 0
                 Attesa = False
@@ -58,8 +58,7 @@ Partial Public Class Main
                 ElseIf Attesa = True Then
                     Attesa = False
                     RispostaUDP = ""
-                    Threading.Thread.Sleep(50)
-                    Continue Do
+                    Return False
                 End If
 
                 Exit Do
@@ -404,8 +403,14 @@ FineTCP:
                 ElseIf Attesa = True Then
                     Attesa = False
                     RispostaRS232 = ""
-                    Threading.Thread.Sleep(50)
-                    Continue Do
+                    COMattiva = False
+                    Try
+                        If SerialPort1.IsOpen = True Then
+                            SerialPort1.Close()
+                        End If
+                    Catch ex As Exception
+                    End Try
+                    Return False
                 End If
 
                 Exit Do
