@@ -153,10 +153,10 @@ Partial Public Class Main
                 TAG_CMD_X_numdocumentilotteria = ""
                 TAG_CMD_X_statoXMLlotteria = ""
                 ''successivi 2 per new modello
-                If arispa(6).Trim.Length > 0 Then
+                If arispa.Length > 6 AndAlso arispa(6).Trim.Length > 0 Then
                     TAG_CMD_X_numdocumentilotteria = arispa(6).Trim
                 End If
-                If arispa(7).Trim.Length > 0 Then
+                If arispa.Length > 7 AndAlso arispa(7).Trim.Length > 0 Then
                     TAG_CMD_X_statoXMLlotteria = arispa(7).Trim
                 End If
 
