@@ -987,9 +987,10 @@ Partial Public Class Main
         ' The layout is day/month/year hour:minute:second.millisecond. Every field except the year
         ' is zero-padded. The hour runs from 0 to 23, and milliseconds take three digits, so 7 ms
         ' is written 007.
-        cLog = DateTime.Now.Day.ToString.Trim.PadLeft(2, "0"c) & "/" & DateTime.Now.Month.ToString.Trim.PadLeft(2, "0"c) & "/" &
-                DateTime.Now.Year.ToString.Trim & " " & DateTime.Now.Hour.ToString.Trim.PadLeft(2, "0"c) & ":" &
-                DateTime.Now.Minute.ToString.Trim.PadLeft(2, "0"c) & ":" & DateTime.Now.Second.ToString.Trim.PadLeft(2, "0"c) & "." & DateTime.Now.Millisecond.ToString.Trim.PadLeft(3, "0"c)
+        Dim dNow As DateTime = DateTime.Now
+        cLog = dNow.Day.ToString.Trim.PadLeft(2, "0"c) & "/" & dNow.Month.ToString.Trim.PadLeft(2, "0"c) & "/" &
+                dNow.Year.ToString.Trim & " " & dNow.Hour.ToString.Trim.PadLeft(2, "0"c) & ":" &
+                dNow.Minute.ToString.Trim.PadLeft(2, "0"c) & ":" & dNow.Second.ToString.Trim.PadLeft(2, "0"c) & "." & dNow.Millisecond.ToString.Trim.PadLeft(3, "0"c)
 
         ListBox1.Items.Add(cLog & "  " & cDato)
         ListBox4.Items.Add(cDato)
