@@ -978,7 +978,7 @@ Partial Public Class Main
                 outfile.Close()
             End Using
         Catch ex As Exception
-
+            If OrCompattoVerboso > 0 Then ScriviLog(1, "Errore scrittura file Response: " & ex.Message, "", 2)
         End Try
 
     End Sub
