@@ -31,7 +31,8 @@ Partial Public Class Main
 
         Dim MessaggioDebug As String
         Dim ResultStringa As String
-        ResultStringa = Date.Now.Day.ToString.Trim.PadLeft(2, "0"c) & "/" & Date.Now.Month.ToString.Trim.PadLeft(2, "0"c) & "/" & Date.Now.Year.ToString.Trim & " " & Date.Now.Hour.ToString.Trim.PadLeft(2, "0"c) & "." & Date.Now.Minute.ToString.Trim.PadLeft(2, "0"c) & "." & Date.Now.Second.ToString.Trim.PadLeft(2, "0"c)
+        Dim Adesso As Date = Date.Now
+        ResultStringa = Adesso.Day.ToString.Trim.PadLeft(2, "0"c) & "/" & Adesso.Month.ToString.Trim.PadLeft(2, "0"c) & "/" & Adesso.Year.ToString.Trim & " " & Adesso.Hour.ToString.Trim.PadLeft(2, "0"c) & "." & Adesso.Minute.ToString.Trim.PadLeft(2, "0"c) & "." & Adesso.Second.ToString.Trim.PadLeft(2, "0"c)
         MessaggioDebug = "Scontrino stampato : " & ResultStringa
         Try
             Using sw As New StreamWriter(CartellaLOG & "\Scontrino.OK", False)
@@ -561,7 +562,7 @@ ChiudiConta:
         PathImportaAnnullato = pathfile
         ' Only the part before the first dot is kept: "DOC.V2.PDF" becomes "DOC.apes". Files that
         ' share that base name therefore map to the same .apes name.
-        pathfile = Replace(pathfile, NomeFile, nomefileApes & ".apes", 1, -1, CompareMethod.Binary)
+        pathfile = Path.Combine(Path.GetDirectoryName(pathfile), nomefileApes & ".apes")
         apesok = 0
         trovato = False
         Try
