@@ -35,7 +35,7 @@ Partial Public Class Main
         Catch ex As Exception
         End Try
 
-        If StrBufCmd.Substring(1, 1) <> ";" Then Protocollo = 1 : GoTo ImpostoErrore
+        If StrBufCmd.Length < 2 OrElse StrBufCmd.Substring(1, 1) <> ";" Then Protocollo = 1 : GoTo ImpostoErrore
         If StrBufCmd.Substring(0, 1).ToUpper <> "C" And StrBufCmd.Substring(0, 1).ToUpper <> "F" And StrBufCmd.Substring(0, 1).ToUpper <> "S" Then Protocollo = 1 : GoTo ImpostoErrore
         LetturaDaları = StrBufCmd.Substring(0, 1).ToUpper
         StrBufCmd = StrBufCmd.Substring(2)
