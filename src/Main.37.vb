@@ -188,12 +188,14 @@ Partial Public Class Main
                 End If
             Else
                 If Modello.ToUpper.Contains("AURA") Then
+                    If FW_Driver.IndexOf("T") > -1 Then FW_Driver = FW_Driver.Substring(FW_Driver.IndexOf("T") + 1)
                     If FW_Driver = "12.9" Then FW_Driver = "12.09"
                     If FW_Driver = "12.8" Then FW_Driver = "12.08"
+                    FW_Driver = "T" & FW_Driver
                 End If
                 ' Other models use the text after the first "T", normalised the same way. For
                 ' example, "T5.44" becomes "544", then "5440", which passes the HELIOS limit of
-                ' 5430. With no "T", FW stays 0 and the check fails.
+                ' 5430. With no "T", FW stays 0 and the check fails (AURA gets the "T" above).
                 custom = FW_Driver.IndexOf("T")
                 If custom > -1 Then
                     FW_Driver = FW_Driver.Substring(custom + 1)
