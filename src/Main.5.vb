@@ -193,7 +193,7 @@ caricaparametri:
 
             End Try
 
-            Exit Sub
+            GoTo caricaflag
         End If
         isPar = 0
         scritta = ""
@@ -213,7 +213,7 @@ caricaparametri:
             Try
                 System.IO.File.Delete(iniName)
             Catch ex As Exception
-
+                GoTo caricaflag
             End Try
             'scrivere il file ini di nuovo
             GoTo caricaparametri
@@ -1825,10 +1825,10 @@ caricaparametri:
 
         cCampoIni = scritta
 
-        isPar = InStr(1, Finput, "SN", CompareMethod.Text)
+        isPar = InStr(1, Finput, vbCrLf & "SN", CompareMethod.Text)
         If isPar = 0 Then GoTo errcaricapar
 
-        scritta = Finput.Substring(isPar - 1)
+        scritta = Finput.Substring(isPar + 1)
         isPar = InStr(1, scritta, vbCrLf)
         If isPar = 0 Then GoTo errcaricapar
 
@@ -1863,6 +1863,7 @@ caricaparametri:
         scritta = scritta.Trim
         cNumIni = scritta
 
+caricaflag:
         InvioComandoPeriodoI = False
 
         Try
