@@ -507,6 +507,9 @@ Partial Public Class Main
                             Me.Timer_Check.Interval = 1000
                             Me.Timer_Check.Enabled = True
                         End If
+                    Else
+                        Me.Timer_Check.Interval = 3000
+                        Me.Timer_Check.Enabled = True
                     End If
 
                 Else
@@ -691,6 +694,9 @@ Partial Public Class Main
                         Else
                             Me.Timer_Check.Enabled = True
                         End If
+                    Else
+                        Me.Timer_Check.Interval = 3000
+                        Me.Timer_Check.Enabled = True
                     End If
 
                 End If
@@ -737,7 +743,9 @@ Esci:
 
         Dim imgdaFile As System.Drawing.Image = System.Drawing.Image.FromFile(Module1.AppPath + "/ICONE/tondo_rosso-003.png")
         ToolTip1.SetToolTip(Me.PictureBox9, "STAMPANTE NON IN LINEA")
+        Dim vecchiaImg As System.Drawing.Image = Me.PictureBox9.Image
         Me.PictureBox9.Image = imgdaFile
+        If vecchiaImg IsNot Nothing Then vecchiaImg.Dispose()
 
         If Module1.ImportaAttivo = True Then
             Module1.ImportaAttivo = False
@@ -768,7 +776,9 @@ Esci:
 
         Dim imgdaFile As System.Drawing.Image = System.Drawing.Image.FromFile(Module1.AppPath + "/ICONE/tondo_verde-003.png")
         ToolTip1.SetToolTip(Me.PictureBox9, "STAMPANTE IN LINEA")
+        Dim vecchiaImg As System.Drawing.Image = Me.PictureBox9.Image
         Me.PictureBox9.Image = imgdaFile
+        If vecchiaImg IsNot Nothing Then vecchiaImg.Dispose()
 
         If ModoServer <> 3 And StatoServer = 1 And Module1.ImportaAttivo = False Then
             Module1.lChiudiImporta = False
