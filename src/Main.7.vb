@@ -95,10 +95,14 @@ Ripeti1:
 
             Loop
 
-            ' NAK or ERR restarts from the CAN/ENQ step without using up any of the nRetry1
-            ' attempts.
+            ' NAK or ERR restarts from the CAN/ENQ step while nRetry1 > 1, using up one attempt
+            ' each time; after that it is handled like a timeout.
             If RispostaRS232 = "NAK" Or RispostaRS232 = "ERR" Then
-                GoTo Ripeti1
+                If nRetry1 > 1 Then
+                    nRetry1 -= 1
+                    GoTo Ripeti1
+                End If
+                TimeoutScadutoComandoInizialeRS232 = True
             End If
 
             ' A timeout on the ENQ handshake is not retried. The printer is marked off, the port
@@ -175,7 +179,11 @@ Ripeti:
 
             Loop
             If RispostaRS232 = "NAK" Or RispostaRS232 = "ERR" Then
-                GoTo Ripeti
+                If nRetry > 1 Then
+                    nRetry -= 1
+                    GoTo Ripeti
+                End If
+                TimeoutScadutoComandoInizialeRS232 = True
             End If
             ' A command timeout restarts the full CAN/ENQ handshake while nRetry1 > 1. For
             ' example, nRetry = 3 allows three command attempts with 100 ms between them, while 0
@@ -469,9 +477,8 @@ Ripeti:
                 End If
 
             Else
-                ' Me.Close does not leave this method. "A5" also matches none of the branches
-                ' below, so it falls to the final Else, which sets ErroreStampante before
-                ' StampanteOn runs.
+                ' After "A5" Me.Close runs Main_FormClosing, which ends the program (End), so
+                ' nothing after it runs.
                 If CodiceErrore = "A5" Then
                     If Not BloccaAudio Then
                         My.Computer.Audio.Play(AppPath + "\audio\AVVISO.wav")
