@@ -147,9 +147,10 @@ Partial Public Class Main
                         Timeout = 0
                         bOK = False
 
-                        ' Three CAN bytes go out before every ENQ. This loop only ends when the
-                        ' printer answers the ENQ with something other than NAK or ERR. After NAK
-                        ' or ERR it waits 50 ms, and after a timeout it resends straight away.
+                        ' Three CAN bytes go out before every ENQ. This loop ends when the
+                        ' printer answers the ENQ with something other than NAK or ERR, or when
+                        ' the timeout budget is used up. After NAK or ERR it waits 50 ms, and
+                        ' after a timeout within the budget it resends straight away.
                         SerialPort1.Write(bCAN, 0, 1)
                         SerialPort1.Write(bCAN, 0, 1)
                         SerialPort1.Write(bCAN, 0, 1)
@@ -188,6 +189,19 @@ Partial Public Class Main
                             If bOK Then
                                 bOK = False
                                 RispostaRS232 = ""
+                                If iTentativi > 1 Then
+                                    iTentativi -= 1
+                                Else
+                                    If OrCompattoVerboso > 0 Then ScriviLog(9, "     Timeout Risposta a ENQ! Elaboro comando successivo", "", 0)
+                                    COMattiva = False
+                                    Try
+                                        If SerialPort1.IsOpen Then SerialPort1.Close()
+                                    Catch ex As Exception
+
+                                    End Try
+                                    r = False
+                                    GoTo proxElab
+                                End If
                             Else
                                 Exit Do
                             End If
@@ -230,13 +244,14 @@ Partial Public Class Main
                         End If
                     Loop
 
-                    ' After a timeout GoTo proxElab goes straight to Next without decrementing
-                    ' iElab, so the next step's command is sent and this one is not repeated.
+                    ' After a timeout within the budget iElab is lowered before GoTo proxElab, so
+                    ' Next raises it again and this step's command is repeated.
                     If bOK Then
                         bOK = False
                         If iTentativi > 1 Then
                             iTentativi -= 1
                             System.Threading.Thread.Sleep(50)
+                            iElab -= 1
                             GoTo proxElab
                         Else
                             If OrCompattoVerboso > 0 Then ScriviLog(9, "     Timeout Risposta a comando! Elaboro comando successivo", "", 0)
@@ -275,6 +290,7 @@ Partial Public Class Main
                         a = 5
                         If OrCompattoVerboso > 0 Then ScriviLog(9, "     Condizione stampante : OK", "", 0)
                         If OrCompattoVerboso > 0 Then ScriviLog(9, "            Busy: NO, Fine Carta: NO, Sportello: CHIUSO, Display: CONNESSO, Errore grave: NO", "", 0)
+                        cValore = ""
                         If cRisposta.Length > 9 Then
                             ' The data fields start at index 9.
                             cValore = cRisposta.Substring(9)
@@ -441,6 +457,7 @@ Partial Public Class Main
                                                 End If
                                             End If
                                         End If
+                                        cValore = cValore.Substring(j)
                                     End If
                                 Next
 
@@ -558,7 +575,7 @@ Partial Public Class Main
                             Next
                             ' Split replaces the array, so the empty strings set above are
                             ' overwritten. A reply with fewer than ten fields throws, the Catch
-                            ' below swallows it, and the step is skipped.
+                            ' below marks the run as failed, and the step is skipped.
                             RispRow = cValore.Split("/"c)
                             ' Payment n goes to aPOS(n-1). It is set to 1 only when field 4 equals
                             ' 1 and field 9 is above zero.
@@ -631,6 +648,7 @@ Partial Public Class Main
                         End If
                     End If
                 Catch ex As Exception
+                    r = False
                 End Try
             End If
 
