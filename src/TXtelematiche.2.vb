@@ -362,7 +362,7 @@ Partial Public Class TXtelematiche
                     For i = 0 To ListBox6.Items.Count - 1
                         Errore2 = False
                         AltreChiusureInData = False
-                        DataTemp = ListBox6.Items(i).ToString.Trim
+                        DataTemp = ListBox6.Items(i).ToString.Trim.PadLeft(6, "0")
                         ' The list holds YYMMDD, and the device command takes the same date as
                         ' DDMMYY, so 240315 becomes 150324.
                         DataTemp = DataTemp.Substring(4, 2) & DataTemp.Substring(2, 2) & DataTemp.Substring(0, 2)
@@ -532,7 +532,7 @@ Partial Public Class TXtelematiche
                                     Select Case True
 
                                         Case RadioButton3.Checked  'VISUALIZZA OGNI TIPO DI CC FF
-                                            If ChiusFin = 0 Then
+                                            If Not Errore2 Then
                                                 ListBox1.Items.Add(dati(0))
                                                 ListBox2.Items.Add(dati(1))
                                                 ListBox3.Items.Add(dati(2))
