@@ -456,7 +456,7 @@ Partial Public Class TXtelematiche
                         My.Computer.Audio.Stop()
                     End If
 
-                    Me.Cursor = Cursors.WaitCursor
+                    Me.Cursor = Cursors.Default
 
                     StopAzzeramento = False
 
@@ -514,6 +514,20 @@ Partial Public Class TXtelematiche
                         ' rest in FineTX as the next candidate, if this one has the wrong
                         ' progressive.
                         PosizioneCarattere = X_X.IndexOf("</p:DatiCorrispettivi>")
+
+                        If PosizioneCarattere < 0 Then
+
+                            Me.Cursor = Cursors.Default
+
+                            Label222.Text = ""
+
+                            Panel23.Visible = False
+
+                            MsgBox("ATTENZIONE!! Nessun dato ricevuto per l'azzeramento " & Progr_Azzeramento & "!", MsgBoxStyle.Exclamation, "Avviso")
+
+                            Exit Sub
+
+                        End If
 
                         FineTX = X_X.Substring(PosizioneCarattere + 22)
 
@@ -885,6 +899,9 @@ Partial Public Class TXtelematiche
                 Dim Nome_File_RX As String = ""
                 Dim Nome_File_RX_X As String = ""
 
+                Dim SalvatDoc As Boolean = False
+                Dim SalvatDocRESP As Boolean = False
+
                 Do While ValutaWhile = True
 
                     'invio sequenza e ricevo  i documenti
@@ -977,7 +994,7 @@ Partial Public Class TXtelematiche
 
                                 Nome_File_RX = System.IO.Path.Combine(AppPath() & "\XML\" & Matricola, Nome_File_X)
 
-                                Dim SalvatDoc As Boolean = False
+                                SalvatDoc = False
 
                                 Try
 
@@ -1027,7 +1044,7 @@ Partial Public Class TXtelematiche
 
                                 Nome_File_RX = System.IO.Path.Combine(AppPath() & "\XML\" & Matricola, Nome_File_RX_X)
 
-                                Dim SalvatDocRESP As Boolean = False
+                                SalvatDocRESP = False
 
                                 Try
 
@@ -1134,9 +1151,17 @@ Partial Public Class TXtelematiche
 
                 ' NumSequenza 1 means only the record was expected, so the message names no reply
                 ' file.
-                If NumSequenza = 1 Then
+                If SalvatDoc = True Then
+
+                    RispostaStampaDoc = "Attenzione!! Errore durante il salvataggio del file XML dell'Azzeramento " & Progr_Azzeramento & "! Si prega di riprovare..."
+
+                ElseIf NumSequenza = 1 Then
 
                     RispostaStampaDoc = "Attenzione!! Lettura e salvataggio del file XML dell'Azzeramento " & Progr_Azzeramento & " eseguito con successo. Il file XML è stato salvato nella cartella XML\" & Matricola & " con il nome " & Nome_File_X
+
+                ElseIf SalvatDocRESP = True Then
+
+                    RispostaStampaDoc = "Attenzione!! Il file XML dell'Azzeramento " & Progr_Azzeramento & " è stato salvato nella cartella XML\" & Matricola & " con il nome " & Nome_File_X & ", ma si è verificato un errore durante il salvataggio della risposta dell'A.d.E! Si prega di riprovare..."
 
                 Else
 
