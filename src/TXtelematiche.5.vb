@@ -509,10 +509,9 @@ Partial Public Class TXtelematiche
                                         RXXbufferTCP = RXXbufferTCP & System.Text.Encoding.Default.GetString(bytes, 0, bytesread)
                                         PrimiOtto = RXXbufferTCP
                                         Dim LunghezzaRisposta As Integer = PrimiOtto.Length
-                                        If LunghezzaRisposta < 8 Then
-                                            GoTo finelet
+                                        If LunghezzaRisposta >= 8 Then
+                                            LetturaCompletata = True
                                         End If
-                                        LetturaCompletata = True
                                     End If
                                     Threading.Thread.Sleep(10)
                                     ' The timeout counts only the 10 ms sleeps, so 30000 means
@@ -660,7 +659,7 @@ filelet2:
                         If netstream.DataAvailable Then
                             bytesread = PrintStreamReader.Read(bytes, 0, bytes.Length)
                             If bytesread = 0 Then
-                                GoTo finelet
+                                GoTo gestionechiusura
                             End If
                             RXXbufferTCP = RXXbufferTCP & System.Text.Encoding.Default.GetString(bytes, 0, bytesread)
                             ' "<<ENDE>>" marks the end of the XML. The buffer is stored whole,
