@@ -192,7 +192,7 @@ Partial Public Class TXtelematiche
                     If Not BloccaAudio Then My.Computer.Audio.Play(AppPath() & "\audio\AVVISO.wav")
                     MsgBox("ATTENZIONE!! Nessun dato ricevuto per l'azzeramento " & NumeroAzzeramento & "!", MsgBoxStyle.Exclamation, "Avviso")
                     If Not BloccaAudio Then My.Computer.Audio.Stop()
-                    Me.Cursor = Cursors.WaitCursor
+                    Me.Cursor = Cursors.Default
                     puoi_uscire = False
                     If CommType = 3 Then
                         TCPIPattivo = False
@@ -213,8 +213,10 @@ Partial Public Class TXtelematiche
                     ' The buffer can hold several DatiCorrispettivi documents one after another.
                     ' Each pass keeps the text up to and including the closing tag (22 is the
                     ' length of "</p:DatiCorrispettivi>") and holds the rest for the next pass.
+                    Dim Trovato As Boolean = False
                     Do
                         pos = CorrispettivoXML_Chiusura.IndexOf("</p:DatiCorrispettivi>")
+                        If pos < 0 Then Exit Do
                         CorrispettivoResiduo = CorrispettivoXML_Chiusura.Substring(pos + 22)
                         CorrispettivoXML_Chiusura = CorrispettivoXML_Chiusura.Substring(0, pos + 22)
 
@@ -234,11 +236,24 @@ Partial Public Class TXtelematiche
 
                         ' Numbers are compared as integers, so "0042" and "42" match. A match
                         ' keeps this document and stops the search.
-                        If Convert.ToInt32(NumeroAzzeramento) = Convert.ToInt32(ProgressivoRisposta) Then Exit Do
+                        If Convert.ToInt32(NumeroAzzeramento) = Convert.ToInt32(ProgressivoRisposta) Then
+                            Trovato = True
+                            Exit Do
+                        End If
 
                         CorrispettivoXML_Chiusura = CorrispettivoResiduo
 
                     Loop
+
+                    If Not Trovato Then
+                        Me.Cursor = Cursors.Default
+                        Label222.Text = ""
+                        Panel23.Visible = False
+                        If Not BloccaAudio Then My.Computer.Audio.Play(AppPath() & "\audio\AVVISO.wav")
+                        MsgBox("ATTENZIONE!! Nessun dato ricevuto per l'azzeramento " & NumeroAzzeramento & "!", MsgBoxStyle.Exclamation, "Avviso")
+                        If Not BloccaAudio Then My.Computer.Audio.Stop()
+                        Exit Sub
+                    End If
 
                     XMLhead = CorrispettivoXML_Chiusura
                     pos_ = XMLhead.IndexOf("<DataOraRilevazione>")
@@ -277,7 +292,7 @@ Partial Public Class TXtelematiche
                         System.IO.Directory.SetCurrentDirectory(AppPath())
 
                         ' The process is not waited on, and disposing it here does not stop the
-                        ' batch. An error while starting it is swallowed.
+                        ' batch. An error while starting it is passed to the outer handler.
                         Using proc As New Process()
                             Try
                                 proc.StartInfo.UseShellExecute = False
@@ -285,6 +300,8 @@ Partial Public Class TXtelematiche
                                 proc.StartInfo.CreateNoWindow = True
                                 proc.Start()
                             Catch ex As Exception
+                                System.IO.Directory.SetCurrentDirectory(PrecDir)
+                                Throw
                             End Try
                         End Using
 
@@ -346,6 +363,8 @@ Partial Public Class TXtelematiche
                                     Me.Focus()
                                 End If
                             End If
+                        Else
+                            CodiceSE = 1
                         End If
 
                     Catch ex As Exception
@@ -528,6 +547,23 @@ Partial Public Class TXtelematiche
                                 Catch ex As Exception
                                     ErroreScrittura = True
                                 End Try
+                                If ErroreScrittura Then
+                                    Me.Cursor = Cursors.Default
+                                    Label222.Text = ""
+                                    Panel23.Visible = False
+                                    If Not BloccaAudio Then My.Computer.Audio.Play(AppPath() & "\audio\ERRORE.wav")
+                                    MsgBox("Attenzione!! Salvataggio del file XML " & NomeFileXML & " non riuscito! Si prega di riprovare...", MsgBoxStyle.Exclamation, "Errore")
+                                    If Not BloccaAudio Then My.Computer.Audio.Stop()
+                                    Exit Sub
+                                End If
+                            Else
+                                Me.Cursor = Cursors.Default
+                                Label222.Text = ""
+                                Panel23.Visible = False
+                                If Not BloccaAudio Then My.Computer.Audio.Play(AppPath() & "\audio\ERRORE.wav")
+                                MsgBox("Attenzione!! Nessun dato corrispettivi per la Chiusura " & NumeroAzzeramento & "!", MsgBoxStyle.Exclamation, "Errore")
+                                If Not BloccaAudio Then My.Computer.Audio.Stop()
+                                Exit Sub
                             End If
                             Continua = False
                         Else
@@ -582,6 +618,14 @@ Partial Public Class TXtelematiche
                         proc.StartInfo.CreateNoWindow = True
                         proc.Start()
                     Catch ex As Exception
+                        System.IO.Directory.SetCurrentDirectory(DirPrecedente)
+                        Me.Cursor = Cursors.Default
+                        Label222.Text = ""
+                        Panel23.Visible = False
+                        If Not BloccaAudio Then My.Computer.Audio.Play(AppPath() & "\audio\ERRORE.wav")
+                        MsgBox("Attenzione!! Invio del file XML non riuscito! Si prega di riprovare...", MsgBoxStyle.Exclamation, "Errore")
+                        If Not BloccaAudio Then My.Computer.Audio.Stop()
+                        Exit Sub
                     End Try
                 End Using
 
@@ -686,6 +730,13 @@ Partial Public Class TXtelematiche
                         MsgBox("Attenzione!! Il file XML dei Corrispettivi dell' Azzeramento " & NumeroAzzeramento & " è stato salvato con il nome " & NomeFileXML & " ed inviato con successo e ricevuto dall'A.d.E. con ID " & IdRicevuto & ". E' stato salvato il file XML di risposta " & NomeFileEsito & ".", MsgBoxStyle.Exclamation, "Avviso")
                         If Not BloccaAudio Then My.Computer.Audio.Stop()
                     End If
+                Else
+                    Me.Cursor = Cursors.Default
+                    Label222.Text = ""
+                    Panel23.Visible = False
+                    If Not BloccaAudio Then My.Computer.Audio.Play(AppPath() & "\audio\ERRORE.wav")
+                    MsgBox("Attenzione!! Risposta dell'A.d.E. vuota per l'Azzeramento " & NumeroAzzeramento & "! Si prega di riprovare...", MsgBoxStyle.Exclamation, "Errore")
+                    If Not BloccaAudio Then My.Computer.Audio.Stop()
                 End If
             End If
         End If
