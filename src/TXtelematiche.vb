@@ -266,9 +266,11 @@ Partial Public Class TXtelematiche
                     End If
                 End If
             Catch e1 As Exception
+                bSockError = True
             End Try
             ' Reached only after an unlisted status code or an exception, since the retry cases
-            ' use Continue Do. The function returns False and the link stays open on this path.
+            ' use Continue Do. The function returns False; the link stays open after an unlisted
+            ' code and is closed after an exception.
             Exit Do
             ' --------------
         Loop
