@@ -207,8 +207,12 @@ Partial Public Class Tecnico
                 ' Three digits are padded so the first two are always the major number. 163
                 ' becomes "1603", giving major 16 and minor 3. 1612 gives major 16 and minor 12.
                 If stinp.Length = 3 Then stinp = stinp.Substring(0, 2) & "0" & stinp.Substring(2, 1)
-                Dim major As Integer = Convert.ToInt32(stinp.Substring(0, 2))
-                Dim minor As Integer = Convert.ToInt32(stinp.Substring(2))
+                Dim major As Integer = 0
+                Dim minor As Integer = 0
+                If stinp.Length >= 4 Then
+                    major = Convert.ToInt32(stinp.Substring(0, 2))
+                    minor = Convert.ToInt32(stinp.Substring(2))
+                End If
                 stinp = ""
                 ' Major 15 or below is always refused, major 16 needs minor 3 or above, and any
                 ' higher major passes.
