@@ -386,6 +386,7 @@ FineLettura:
         Dim OutStr As String
         Dim Num1 As String
         OutStr = RitornaCom
+        If OutStr.Length = 0 Then GoTo FineLettura
         Num1 = OutStr.Substring(0, 2)
         If Num1 <> "00" Then
             GoTo FineLettura
@@ -592,10 +593,18 @@ FineLettura:
         Dim Lista As String
         Dim z As String
         Lista = RitornaCom
+        If Lista.Length = 0 Then
+            Me.Cursor = Cursors.Default
+            If Not (BloccaAudio) Then My.Computer.Audio.Play((AppPath & "\audio\ERRORE.wav"))
+            MsgBox("ATTENZIONE!! Richiesta di cambio endpoint per trasmissione corrispettivi non riuscita! Si prega di riprovare...", vbCritical + vbOKOnly, "Errore")
+            If Not (BloccaAudio) Then My.Computer.Audio.Stop()
+            Exit Sub
+        End If
         z = Lista.Substring(0, 2)
         ' "00" means success. 1A, 2C, 33 and 61 get their own messages. Any other code is looked
         ' up through DammiPostaction and shown from PostActionError.
         If z = "00" Then
+            If RadioButton4.Checked = True Then SeleEndpoint = 2 Else SeleEndpoint = 1
             Me.Cursor = Cursors.Default
             If Not (BloccaAudio) Then My.Computer.Audio.Play((AppPath & "\audio\AVVISO.wav"))
             MsgBox("ATTENZIONE!! Richiesta di cambio endpoint per trasmissione corrispettivi eseguita con successo.", vbExclamation + vbOKOnly, "Avviso")
