@@ -194,6 +194,7 @@ Partial Public Class Tecnico
 altrilab:
             ' Codes 1A, 2C, 33 and 61 are busy, no paper, cover open and display disconnected.
             ' Each one leaves step 3 undone so the operator can retry.
+            Panel12.Visible = False
             If ColoreTesto = "1A" Then
                 Me.Cursor = Cursors.Default
                 If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\AVVISO.wav")
