@@ -124,6 +124,10 @@ Partial Public Class Tecnico
 
                 TastoSeloTec = 0
                 SettaColoreTastiTec()
+                LockKey = False
+                AbilitaTastiDisplay()
+                Timer2.Interval = 200
+                Timer2.Enabled = True
                 Exit Sub
             End If
         End If
@@ -255,7 +259,7 @@ Partial Public Class Tecnico
             Con = InviaUnoTCP_DCR("x/7///")
         End If
 
-        If Con = False Then
+        If Con = False OrElse RitornaCom.Length < 2 Then
             If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\AVVISO.wav")
             MsgBox("ATTENZIONE!! Scrittura nuovo numero Fattura non riuscita!", MsgBoxStyle.Critical, "Avviso")
             If BloccaAudio = False Then My.Computer.Audio.Stop()
@@ -330,6 +334,12 @@ Partial Public Class Tecnico
             Con = InviaUnoTCP("x/1///")
         ElseIf CommType = 4 Then
             Con = InviaUnoTCP_DCR("x/1///")
+        End If
+
+        If Con = False OrElse RitornaCom.Length < 2 OrElse RitornaCom.Substring(0, 2) <> "00" Then
+            If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\AVVISO.wav")
+            MsgBox("ATTENZIONE!! Stampa dei Totali Venduto non riuscita!", MsgBoxStyle.Critical, "Avviso")
+            If BloccaAudio = False Then My.Computer.Audio.Stop()
         End If
 
         LockKey = False
