@@ -214,7 +214,7 @@ richiesta2:
         Dim Buffer As String
         Dim sTmp As String
 
-        If Not DatoRitorno Then
+        If Not DatoRitorno OrElse RitornaCom.Length < 2 Then
             Me.Cursor = Cursors.Default
             Panel28.Visible = False
 
@@ -358,17 +358,19 @@ yesconferma2:
         Pointer = InStr(1, Buffer, "/")
         Tokens = Buffer.Substring(0, Pointer - 1).Trim
 
-        ' This builds hhmmss from the PC clock, with each part zero-padded to two digits. For
-        ' example, 9:05:07 gives "090507". cData holds the minutes here.
-        cOra = DateTime.Now.Hour.ToString.Trim.PadLeft(2, "0")
-        cData = DateTime.Now.Minute.ToString.PadLeft(2, "0")
-        sbuff = cOra + cData + DateTime.Now.Second.ToString.Trim.PadLeft(2, "0")
-
         Dim okSetOrario As Boolean
+        Dim adesso As DateTime
 
 
-' Every retry from here resends the same Ris and sbuff; only the reply is read again.
+' Every retry from here resends the same Ris with sbuff rebuilt from the PC clock; the reply is read again.
 richiesta:
+
+        ' This builds hhmmss from one reading of the PC clock, with each part zero-padded to two
+        ' digits. For example, 9:05:07 gives "090507". cData holds the minutes here.
+        adesso = DateTime.Now
+        cOra = adesso.Hour.ToString.Trim.PadLeft(2, "0")
+        cData = adesso.Minute.ToString.PadLeft(2, "0")
+        sbuff = cOra + cData + adesso.Second.ToString.Trim.PadLeft(2, "0")
 
         If CommType = 1 Then
             okSetOrario = InviaUnoRS232("T/" + Ris + "/" + sbuff + "/")
@@ -380,7 +382,7 @@ richiesta:
             okSetOrario = InviaUnoTCP_DCR("T/" + Ris + "/" + sbuff + "/")
         End If
 
-        If Not okSetOrario Then
+        If Not okSetOrario OrElse RitornaCom.Length < 2 Then
             Me.Cursor = Cursors.Default
             Panel28.Visible = False
 
@@ -608,7 +610,7 @@ yesallinea:
         Else
             Buffer = RitornaCom
 
-            sTmp = Buffer.Substring(0, 2)
+            sTmp = Buffer.PadRight(2).Substring(0, 2)
 
             If Not sTmp = "00" Then
 
@@ -734,8 +736,8 @@ yesallinea:
     End Sub
 
     ''' <summary>
-    ''' Only the last character is tested, against ASCII 48 to 57 ("0" to "9"), which matches one
-    ''' check per typed key. An empty string is accepted.
+    ''' Every character is tested, against ASCII 48 to 57 ("0" to "9"), so pasted or inserted
+    ''' text is checked too. An empty string is accepted.
     ''' </summary>
     Private Sub CheckNum(ByVal dato As String)
         'Selezione carattere con codice ascii menore di quello dello zero e maggiore di 9
@@ -746,13 +748,15 @@ yesallinea:
 
         If dato.Length > 0 Then
 
-            If Asc(dato.Substring(dato.Length - 1, 1)) < 48 Then
-                lRitorno = True
-            Else
-                If Asc(dato.Substring(dato.Length - 1, 1)) > 57 Then
+            For i As Integer = 0 To dato.Length - 1
+                If Asc(dato.Substring(i, 1)) < 48 Then
                     lRitorno = True
+                Else
+                    If Asc(dato.Substring(i, 1)) > 57 Then
+                        lRitorno = True
+                    End If
                 End If
-            End If
+            Next
 
         End If
 
