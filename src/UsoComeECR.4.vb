@@ -211,7 +211,7 @@ ERR000:
     End Sub
     ''' <summary>
     ''' Restores the invoice and PLU price keys by writing 58 to setting 29 and 47 to setting 4.
-    ''' Only setting 29 is read.
+    ''' Only setting 29 is read; setting 4 is always written.
     ''' </summary>
     Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")
@@ -285,25 +285,22 @@ ERR000:
                 GoTo ERR000
             End If
         End If
-        ' The value tested is the one read for setting 29, since setting 4 is never read here.
-        ' This write is skipped only when setting 29 reads 47.
-        If quantita_clienti <> "47" Then
-            Stringa = "G/4/1/0/47/"
-            If CommType = 1 Then
-                res = InviaUnoRS232(Stringa)
-            ElseIf CommType = 2 Then
-                res = InviaUnoUDP(Stringa)
-            Else
-                res = InviaUnoTCP(Stringa)
-            End If
-            If res = False Then
-                GoTo ERR000
-            End If
-            fstr = RitornaCom
-            comando = fstr.Substring(0, 2)
-            If comando <> "00" Then
-                GoTo ERR000
-            End If
+        ' Setting 4 is written whatever setting 29 reads, since setting 4 is never read here.
+        Stringa = "G/4/1/0/47/"
+        If CommType = 1 Then
+            res = InviaUnoRS232(Stringa)
+        ElseIf CommType = 2 Then
+            res = InviaUnoUDP(Stringa)
+        Else
+            res = InviaUnoTCP(Stringa)
+        End If
+        If res = False Then
+            GoTo ERR000
+        End If
+        fstr = RitornaCom
+        comando = fstr.Substring(0, 2)
+        If comando <> "00" Then
+            GoTo ERR000
         End If
 
         Me.Cursor = Cursors.Default
