@@ -755,17 +755,16 @@ Partial Public Class UsoComeECR
                 lRitorno = True
 
             Else
-                ' The scan runs only when the last character is a digit. It stops at the first
-                ' character outside '0'..'9'. If that character is a comma, the text is accepted
-                ' and the rest is not scanned. For example, "1,x5" passes, because the scan stops
-                ' at the comma before reaching 'x'.
+                ' The scan runs only when the last character is a digit. The first comma is
+                ' accepted and the scan goes on. It stops at any other character outside
+                ' '0'..'9', or at a second comma. For example, "1,x5" fails at 'x'.
                 For k As Integer = 1 To dato.Length
                     If Asc(dato.Substring(k - 1, 1)) < 48 Then
                         lRitorno = True
-                        If dato.Substring(k - 1, 1) = "," Then
+                        If dato.Substring(k - 1, 1) = "," AndAlso dato.IndexOf(",") = k - 1 Then
                             lRitorno = False
                         End If
-                        Exit For
+                        If lRitorno Then Exit For
                     ElseIf Asc(dato.Substring(k - 1, 1)) > 57 Then
                         lRitorno = True
                         Exit For
