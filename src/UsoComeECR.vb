@@ -140,8 +140,8 @@ Partial Public Class UsoComeECR
                     End If
                 Loop
 
-                ' The ENQ is resent after NAK, an unexpected reply or a timeout, with a 50 ms
-                ' pause each time. Only an ACK, or an exception, leaves this loop.
+                ' The ENQ is resent after NAK or an unexpected reply, with a 50 ms pause each
+                ' time. A timeout returns False; only an ACK moves on to the command.
                 If RispostaUDP = "NAK" Or RispostaUDP = "ERR" Then
 
                     System.Threading.Thread.Sleep(50)
@@ -150,7 +150,8 @@ Partial Public Class UsoComeECR
 
                     ScadutoTempo = False
                     RispostaUDP = ""
-                    System.Threading.Thread.Sleep(50)
+                    InviaUnoUDP = False
+                    Exit Function
 
                 Else
                     Exit Do
@@ -162,6 +163,7 @@ Partial Public Class UsoComeECR
             Do
 
                 AspettoACKNAK = False
+                RXbufferUDP = ""
                 WaitRispostaUDP = True
                 WaitRispostaComandoUDP = True
                 dataInizio = DateTime.Now
@@ -327,6 +329,7 @@ Partial Public Class UsoComeECR
                             lunghezzaComando = myreader.Read(bytesrx, 0, bytesrx.Length)
                             ' Read returning 0 means the remote side closed the stream.
                             If lunghezzaComando = 0 Then
+                                ServizioTCPattivo = False
                                 GoTo ErroreTCP
                             End If
                             bytesricevuti = bytesricevuti & System.Text.Encoding.Default.GetString(bytesrx, 0, CInt(lunghezzaComando))
