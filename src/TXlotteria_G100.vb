@@ -549,6 +549,7 @@ Public Class TXlotteria_G100
                     End If
                 End If
             Catch ex As Exception
+                err = True
             End Try
             ' Reached when no branch continued the loop. Each call therefore makes one exchange
             ' unless a retry branch used Continue Do.
@@ -817,6 +818,7 @@ Fine:
                     End If
                 End If
             Catch ex As Exception
+                err = True
             End Try
             Exit Do
         Loop

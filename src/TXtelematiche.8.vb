@@ -422,6 +422,7 @@ Partial Public Class TXtelematiche
                     End If
                 End If
             Catch ex As Exception
+                err = True
             End Try
             Exit Do
         Loop
