@@ -168,13 +168,15 @@ Partial Public Class Main
                         ' For a "5/n/..." row, n is the number before the next "/". aPOS is read
                         ' from zero, so "5/3/..." checks aPOS(2). A flagged entry raises the
                         ' timeout for this one command to 130000 ms (130 s). This parse runs
-                        ' outside the Try below, so the row must have a "/" after the number.
+                        ' outside the Try below; a row without a number there keeps the timeout.
                         If ComTCP.Substring(0, 2) = "5/" Then
                             ComTCP = ComTCP.Substring(2)
                             Sep = ComTCP.IndexOf("/")
-                            NumSubTot = Convert.ToInt32(ComTCP.Substring(0, Sep))
-                            If aPOS(NumSubTot - 1) = 1 Then
-                                TimeoutMS = 130000
+                            If Sep = -1 Then Sep = ComTCP.Length
+                            If Sep > 0 AndAlso Integer.TryParse(ComTCP.Substring(0, Sep), NumSubTot) AndAlso NumSubTot > 0 Then
+                                If aPOS(NumSubTot - 1) = 1 Then
+                                    TimeoutMS = 130000
+                                End If
                             End If
                         End If
                     End If
