@@ -448,7 +448,7 @@ Partial Public Class Main
                                         If FileResponse = 1 Then
                                             ScriviInTAG(15, Risposta_act)
                                         End If
-                                    ElseIf ScontrinoCMD.Length = 7 Then
+                                    ElseIf ScontrinoCMD.Length = 7 AndAlso ScontrinoCMD.Substring(0, 4) = "0/2/" Then
                                         If ScontrinoCMD.Substring(0, 4) = "0/2/" Then
                                             If Not ModelloNewFW Then
                                                 If FileResponse = 1 Then

@@ -348,7 +348,7 @@ Partial Public Class Main
                                 If FileResponse = 1 Then ScriviInTAG(2, SerialNumber)
                             ElseIf TestoComando.Length = 4 And TestoComando = "0/2/" Then
                                 If FileResponse = 1 Then ScriviInTAG(15, SerialNumber)
-                            ElseIf TestoComando.Length = 7 Then
+                            ElseIf TestoComando.Length = 7 AndAlso TestoComando.Substring(0, 4) = "0/2/" Then
                                 If TestoComando.Substring(0, 4) = "0/2/" Then If FileResponse = 1 Then ScriviInTAG(16, SerialNumber)
                             ElseIf TestoComando.Length = 4 And TestoComando = "0/3/" Then
                                 If FileResponse = 1 Then ScriviInTAG(17, SerialNumber)

@@ -440,7 +440,7 @@ Partial Public Class Main
                                         If FileResponse = 1 Then
                                             ScriviInTAG(15, Tre)
                                         End If
-                                    ElseIf ComandoAttuale.Length = 7 Then
+                                    ElseIf ComandoAttuale.Length = 7 AndAlso ComandoAttuale.Substring(0, 4) = "0/2/" Then
                                         If ComandoAttuale.Substring(0, 4) = "0/2/" Then
                                             If Not ModelloNewFW Then
                                                 If FileResponse = 1 Then
