@@ -112,7 +112,6 @@ Partial Public Class Main
                 ScriviLog(9, Comando, "", 0)
             End If
 
-            strCount = 3
             TimeoutRx = False
             tn = 0
             lSpento = False
@@ -150,16 +149,18 @@ Partial Public Class Main
                         Loop
 
                         If TimeoutRx Then
+                            ' strCount is reset to 3 once a command is answered, as in the framed
+                            ' request.
                             If strCount > 0 Then
                                 strCount = strCount - 1
                                 Thread.Sleep(50)
+                                indice = indice - 1
                                 GoTo ReadTimeoutReached
                             Else
                                 If OrCompattoVerboso > 0 Then
                                     ScriviLog(9, "     Timeout Risposta a comando! Elaboro comando successivo", "", 0)
                                 End If
                                 lRispostaDDP = False
-                                Exit Sub
 
                             End If
 
@@ -167,6 +168,7 @@ Partial Public Class Main
                             If OrCompattoVerboso > 0 Then
                                 ScriviLog(9, "     Ricevuto messaggio :" & Prompt, "", 0)
                             End If
+                            strCount = 3
 
                             Select Case Prompt.Substring(0, 2)
                                 Case "00"
