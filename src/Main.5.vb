@@ -1807,9 +1807,9 @@ caricaparametri:
         'CAMPO=TN
         'Matricola =
 
-        isPar = InStr(1, Finput, "CAMPO", CompareMethod.Text)
+        isPar = InStr(1, Finput, vbCrLf & "CAMPO", CompareMethod.Text)
         If isPar = 0 Then GoTo errcaricapar
-        scritta = Finput.Substring(isPar - 1)
+        scritta = Finput.Substring(isPar + 1)
         isPar = InStr(1, scritta, vbCrLf)
         If isPar = 0 Then GoTo errcaricapar
 
@@ -1845,9 +1845,9 @@ caricaparametri:
 
         'NUM=1
 
-        isPar = InStr(1, Finput, "NUM", CompareMethod.Text)
+        isPar = InStr(1, Finput, vbCrLf & "NUM", CompareMethod.Text)
         If isPar = 0 Then GoTo errcaricapar
-        scritta = Finput.Substring(isPar - 1)
+        scritta = Finput.Substring(isPar + 1)
         isPar = InStr(1, scritta, vbCrLf)
         If isPar = 0 Then GoTo errcaricapar
 
