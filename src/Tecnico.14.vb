@@ -98,7 +98,7 @@ Partial Public Class Tecnico
                 ElseIf ScadutoTempo = True Then
                     ScadutoTempo = False
                     RispostaUDP = ""
-                    System.Threading.Thread.Sleep(50)
+                    Return False
                 Else
                     Exit Do
                 End If
@@ -107,6 +107,7 @@ Partial Public Class Tecnico
             ' INVIO COMANDO
             Do
                 AspettoACKNAK = False
+                RXbufferUDP = ""
                 WaitRispostaUDP = True
                 WaitRispostaComandoUDP = True
                 dataInizio = DateTime.Now
@@ -403,8 +404,14 @@ FineTCP:
                 ElseIf Attesa = True Then
                     Attesa = False
                     RispostaRS232 = ""
-                    Threading.Thread.Sleep(50)
-                    Continue Do
+                    COMattiva = False
+                    Try
+                        If SerialPort1.IsOpen = True Then
+                            SerialPort1.Close()
+                        End If
+                    Catch ex As Exception
+                    End Try
+                    Return False
                 End If
 
                 Exit Do

@@ -438,8 +438,8 @@ ErroreTCP:
 
                 Loop
 
-                ' Retry rules match the UDP path: NAK, ERR or timeout resend the ENQ after 50 ms,
-                ' and any other result moves on.
+                ' Retry rules match the UDP path: NAK or ERR resend the ENQ after 50 ms, a timeout
+                ' returns False, and any other result moves on.
                 If RispostaRS232 = "NAK" Or RispostaRS232 = "ERR" Then
 
                     System.Threading.Thread.Sleep(50)
@@ -449,7 +449,14 @@ ErroreTCP:
                     If ScadutoTempo = True Then
                         ScadutoTempo = False
                         RispostaRS232 = ""
-                        System.Threading.Thread.Sleep(50)
+                        COMattiva = False
+                        Try
+                            If SerialPort1.IsOpen Then
+                                SerialPort1.Close()
+                            End If
+                        Catch e As Exception
+                        End Try
+                        Return False
 
 
                     Else
