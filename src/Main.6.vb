@@ -666,6 +666,9 @@ Partial Public Class Main
                         Else
                             Me.Timer_Check.Enabled = True
                         End If
+                    Else
+                        Me.Timer_Check.Interval = 3000
+                        Me.Timer_Check.Enabled = True
                     End If
 
                 Else
