@@ -237,8 +237,9 @@ Partial Class Main
                 Dim BufferFileXML As String = BufferXML
                 ' The buffer can also carry the tax office's reply after the data. The saved file
                 ' therefore stops right after "</p:DatiCorrispettivi>", and 22 is that tag's
-                ' length, so the tag itself is kept.
+                ' length, so the tag itself is kept. Without that tag there is no data to save.
                 Pos = BufferFileXML.IndexOf("</p:DatiCorrispettivi>")
+                If Pos < 0 Then ErCodice = 6 : GoTo ErroreFisDoc
                 BufferFileXML = BufferFileXML.Substring(0, Pos + 22)
                 ' On Aura models only the full UTF-8 declaration is searched, on the others any
                 ' "<?xml version=". Pos > 0 drops text before the declaration. 0 or -1 keeps the
