@@ -134,7 +134,7 @@ Partial Public Class Main
                 Directory.SetCurrentDirectory(AppPath)
 
                 ' Disposing the Process object neither waits for the script nor stops it; the
-                ' script keeps running. A failure to start is swallowed here.
+                ' script keeps running. A failure to start goes to the outer handler.
                 Using ffsp As New Process
                     Try
                         ffsp.StartInfo.UseShellExecute = False
@@ -142,6 +142,8 @@ Partial Public Class Main
                         ffsp.StartInfo.CreateNoWindow = True
                         ffsp.Start()
                     Catch ex As Exception
+                        Directory.SetCurrentDirectory(LastPath)
+                        Throw
                     End Try
                 End Using
 
@@ -330,6 +332,8 @@ Partial Public Class Main
                         ffsp.StartInfo.CreateNoWindow = True
                         ffsp.Start()
                     Catch ex As Exception
+                        Directory.SetCurrentDirectory(LastPath)
+                        Throw
                     End Try
                 End Using
 
