@@ -51,6 +51,14 @@ Partial Public Class UsoComeECR
             End If
 
         Else 'cerco t in avanti
+            ' AURA versions are normalised as in Main's check, with or without the "T": "12.9"
+            ' becomes "12.09", which does not pass.
+            If Modello.ToUpper.Contains("AURA") Then
+                If VerDaCercare.IndexOf("T") > -1 Then VerDaCercare = VerDaCercare.Substring(VerDaCercare.IndexOf("T") + 1)
+                If VerDaCercare = "12.9" Then VerDaCercare = "12.09"
+                If VerDaCercare = "12.8" Then VerDaCercare = "12.08"
+                VerDaCercare = "T" & VerDaCercare
+            End If
             ipos = VerDaCercare.IndexOf("T")
             If ipos > -1 Then
                 VerDaCercare = VerDaCercare.Substring(ipos + 1)
