@@ -313,6 +313,7 @@ Partial Public Class Main
                                                         End If
 
                                                     End If
+                                                    TestoApp = TestoApp.Substring(index)
                                                 End If
                                             Next
                                         End If
