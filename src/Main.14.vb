@@ -128,9 +128,9 @@ Partial Public Class Main
             riga = ""
             Prompt = ""
 
-            ' Any exception in this block is swallowed, and the loop goes on with the next indice.
-            ' That includes a short reply, a missing "/" or a non-numeric field. Values already
-            ' stored from that reply stay.
+            ' Any exception in this block marks the request incomplete, and the loop goes on with
+            ' the next indice. That includes a short reply, a missing "/" or a non-numeric field.
+            ' Values already stored from that reply stay.
             Try
                 If netstream.CanWrite Then
                     Dim sendBytes As [Byte]() = System.Text.Encoding.Default.GetBytes(cmd)
@@ -206,7 +206,8 @@ Partial Public Class Main
                                     End If
                                     ' The first two characters hold the status code and the first
                                     ' nine are header. A reply of nine characters or fewer leaves
-                                    ' TestoApp holding the previous command's text.
+                                    ' TestoApp empty.
+                                    TestoApp = ""
                                     If Prompt.Length > 9 Then
                                         TestoApp = Prompt.Substring(9)
                                     End If
@@ -508,6 +509,7 @@ Partial Public Class Main
                     End If
                 End If
             Catch ex As Exception
+                lRispostaDDP = False
             End Try
 
 ReadTimeoutReached:
@@ -566,7 +568,8 @@ ReadTimeoutReached:
         End Try
 
 
-        ' lRispostaDDP is cleared when Case Else has used up TentativiRisposta or a command timed out.
+        ' lRispostaDDP is cleared when Case Else has used up TentativiRisposta, or a command timed
+        ' out or threw.
         If lRispostaDDP Then
             If OrCompattoVerboso > 0 Then
                 ScriviLog(1, "Richiesta Dati Iniziali eseguita con successo!", "", 2)

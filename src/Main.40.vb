@@ -179,6 +179,7 @@ Partial Public Class Main
                                     If OrCompattoVerboso > 0 Then
                                         ScriviLog(9, "            Busy: NO, Fine Carta: NO, Sportello: CHIUSO, Display: CONNESSO, Errore grave: NO", "", 0)
                                     End If
+                                    TestoApp = ""
                                     If Prompt.Length > 9 Then
                                         TestoApp = Prompt.Substring(9)
                                     End If
@@ -427,6 +428,7 @@ Partial Public Class Main
                     End If
                 End If
             Catch ex As Exception
+                lRispostaDDP = False
             End Try
 
 ReadTimeoutReached:
