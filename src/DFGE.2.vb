@@ -510,13 +510,10 @@ Partial Public Class DFGE
 
                                 buff &= Encoding.Default.GetString(byAccetto, 0, CInt(lngXdBr))
                                 risposta = buff
-                                ' The reply counts as complete after the first read that brings
-                                ' the buffer to 8 characters or more. A first read shorter than
-                                ' that fails the call instead of waiting for more.
+                                ' The reply counts as complete after the read that brings the
+                                ' buffer to 8 characters or more; a shorter one waits for more.
                                 If risposta.Length >= 8 Then
                                     blnStop = True
-                                Else
-                                    GoTo uscita
                                 End If
                             End If
                             Thread.Sleep(10)

@@ -184,12 +184,8 @@ Partial Public Class Main
                             ResponseDATA = ResponseDATA & System.Text.Encoding.Default.GetString(readNetwork, 0, CInt(NRead))
                             ResponseString = ResponseDATA
                             nTotalReade = ResponseString.Length
-                            ' The first chunk decides the outcome: fewer than 8 characters is
-                            ' treated as a failure and drops the connection.
-                            If nTotalReade < 8 Then
-                                GoTo FineTCP
-                            End If
-                            SerialDATAInBuffer = True
+                            ' Fewer than 8 characters so far waits for the rest of the reply.
+                            If nTotalReade >= 8 Then SerialDATAInBuffer = True
                         End If
                         ' Timeout is counted in 10 ms sleeps, e.g. 3000 gives about 300 polls;
                         ' time spent inside Read is not counted, and with Timeout 0 the loop stops

@@ -521,11 +521,8 @@ Partial Public Class Main
                             risposta = risposta & System.Text.Encoding.Default.GetString(bufferRX, 0, CInt(lenRX))
                             si = risposta
                             lenRX = si.Length
-                            ' The first chunk read must hold at least 8 characters. A shorter one
-                            ' fails the call instead of waiting for more, and only one chunk is
-                            ' read.
-                            If lenRX < 8 Then GoTo terminatcp2
-                            termina = True
+                            ' Fewer than 8 characters so far waits for the rest of the reply.
+                            If lenRX >= 8 Then termina = True
                         End If
                         Thread.Sleep(10)
                         ' i counts only the sleeps: 24,000 passes of 10 ms reach 240,000. Time

@@ -399,12 +399,8 @@ Public Class TXlotteria_G100
                                     BufferRX += Encoding.Default.GetString(dataRX, 0, BytesRead)
                                     buffer = BufferRX
                                     Dim nc = buffer.Length
-                                    ' A reply shorter than 8 characters is treated as broken: the
-                                    ' connection is closed and the call fails with an empty
-                                    ' RispostaSingleCMD.
-                                    If nc < 8 Then
-                                        GoTo ChiudiTCP
-                                    Else
+                                    ' A reply shorter than 8 characters so far waits for the rest.
+                                    If nc >= 8 Then
                                         Ricevuto = True
                                     End If
                                 End If

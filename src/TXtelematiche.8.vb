@@ -301,9 +301,7 @@ Partial Public Class TXtelematiche
                                     BufferRX += Encoding.Default.GetString(dataRX, 0, BytesRead)
                                     buffer = BufferRX
                                     Dim nc = buffer.Length
-                                    If nc < 8 Then
-                                        GoTo ChiudiTCP
-                                    Else
+                                    If nc >= 8 Then
                                         Ricevuto = True
                                     End If
                                 End If

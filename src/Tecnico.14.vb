@@ -234,10 +234,7 @@ Partial Public Class Tecnico
                             End If
                             ResponseDATA = ResponseDATA & System.Text.Encoding.Default.GetString(readNetwork, 0, CInt(NRead))
                             ResponseString = ResponseDATA
-                            If ResponseString.Length < 8 Then
-                                GoTo FineTCP
-                            End If
-                            SerialDATAInBuffer = True
+                            If ResponseString.Length >= 8 Then SerialDATAInBuffer = True
                         End If
                         Threading.Thread.Sleep(10)
                         TempoPassato += 10

@@ -335,11 +335,8 @@ Partial Public Class UsoComeECR
                             bytesricevuti = bytesricevuti & System.Text.Encoding.Default.GetString(bytesrx, 0, CInt(lunghezzaComando))
                             RispostaDaEcr = bytesricevuti
 
-                            ' Only the bytes from a single read are judged. A reply shorter than 8
-                            ' characters fails at once instead of waiting for more data.
-                            If (RispostaDaEcr.Length < (8)) Then
-                                GoTo ErroreTCP
-                            Else
+                            ' A reply shorter than 8 characters so far waits for more data.
+                            If RispostaDaEcr.Length >= 8 Then
                                 HoRisposta = True
 
                             End If
