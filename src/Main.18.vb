@@ -170,8 +170,8 @@ Partial Public Class Main
 
                     If Not comprendierror Then
                         If netstream.CanRead Then
-                            ' The wait ends as soon as any bytes are read. The reply decoded
-                            ' below is whatever that single read returned. Only the 10 ms
+                            ' The wait ends once 8 characters or more are read, so a reply
+                            ' that arrives in pieces is read whole. Only the 10 ms
                             ' sleeps are counted, so the real wait is at least timeoutmax
                             ' milliseconds. For example, 5000 gives about 500 passes.
                             Do Until received Or timeout
@@ -183,7 +183,7 @@ Partial Public Class Main
                                     If byteslette = 0 Then GoTo errore 'l'altro lato non c'è più si esce subito con errore
                                     lettoantistorico = lettoantistorico & System.Text.Encoding.Default.GetString(readbuffer, 0, CInt(byteslette))
                                     ReplyTcpIP = lettoantistorico
-                                    received = True
+                                    If ReplyTcpIP.Length >= 8 Then received = True
                                     nummaxriprova = 3
                                 End If
                                 Threading.Thread.Sleep(10)
