@@ -1952,7 +1952,7 @@ errcaricapar:
         Try
             System.IO.File.Delete(iniName)
         Catch ex As Exception
-
+            GoTo caricaflag
         End Try
         'scrivere il file ini di nuovo
         GoTo caricaparametri
