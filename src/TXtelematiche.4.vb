@@ -558,9 +558,8 @@ Partial Public Class TXtelematiche
                             Progr_Azzeramento_S = Progr_Azzeramento_S.Substring(0, PosizioneCarattere).Trim
 
                             ' The comparison is numeric, so a "0012" in the XML matches the
-                            ' selected "12". The loop ends on a match, or when a piece has no
-                            ' <Progressivo>; in that case the last piece examined is what gets
-                            ' saved.
+                            ' selected "12". The loop ends on a match; a piece with no
+                            ' <Progressivo> means the selected closing was not received.
                             If Convert.ToInt32(Progr_Azzeramento) = Convert.ToInt32(Progr_Azzeramento_S) Then
 
                                 Exit Do
@@ -573,7 +572,15 @@ Partial Public Class TXtelematiche
 
                         Else
 
-                            Exit Do
+                            Me.Cursor = Cursors.Default
+
+                            Label222.Text = ""
+
+                            Panel23.Visible = False
+
+                            MsgBox("ATTENZIONE!! Nessun dato ricevuto per l'azzeramento " & Progr_Azzeramento & "!", MsgBoxStyle.Exclamation, "Avviso")
+
+                            Exit Sub
 
                         End If
 
