@@ -242,6 +242,13 @@ Public Class DFGETests
                    d.Button1.PerformClick()
                    Assert.Equal({"ATTENZIONE!! Si conferma la ristampa del Documento Fiscale numero 3 della Chiusura Giornaliera numero 3?",
                                  "ATTENZIONE!! Ristampa del documento eseguita con successo!"}, Messaggi)
+                   ' un numero incollato con una lettera in mezzo, poi uno oltre l'intero: avvisi, nulla si ristampa
+                   Messaggi.Clear()
+                   d.TextBox1.Text = "1a2"
+                   Assert.Equal("", d.TextBox1.Text)
+                   d.TextBox1.Text = "99999999999"
+                   d.Button1.PerformClick()
+                   Assert.Equal({"ATTENZIONE! I caratteri consentiti sono da 0 a 9!", "ATTENZIONE!! Inserire il numero del Documento!"}, Messaggi)
                End Sub)
     End Sub
 

@@ -79,6 +79,9 @@ Public Class MainTests
                    Assert.Contains("<ESITO>OK</ESITO>", Response("mt_vendita"))
                    Assert.True(File.Exists(Path.Combine(Log, "Scontrino.OK")))
                    Assert.Contains(M.ListBox4.Items.Cast(Of Object), Function(x) x.ToString.Contains("mt_vendita"))
+                   ' la chiusura senza "/" finale: il programma lo aggiunge, il numero del pagamento si legge lo stesso
+                   Servi("mt_vendita5.txt", "3/S/ACQUA//1/1.50/1////0/", "5/1")
+                   Assert.Contains("<ESITO>OK</ESITO>", Response("mt_vendita5"))
                End Sub)
     End Sub
 
@@ -211,6 +214,10 @@ Public Class MainTests
                        Assert.Equal(5000L, TimeoutRisposta)
                        Assert.Equal("PROVA*.PRN", CStr(Campo("FileRicerca")).ToUpper)
                        Assert.True(M.CheckBox256.Checked)
+                       ' "SN" in un'intestazione non è la riga della matricola
+                       File.WriteAllText(ini, originale.Replace("Head1=" & vbCrLf, "Head1=BAR ROSSI SNC" & vbCrLf))
+                       Chiama("LoadParametri")
+                       Assert.Contains("Head1=BAR ROSSI SNC", File.ReadAllText(ini))
                        File.WriteAllText(ini, originale.Replace("IPPort=" & Porta, "IPPort=70000"))
                        Chiama("LoadParametri")
                        Assert.Contains("ServerStato=Off", File.ReadAllText(ini))

@@ -197,6 +197,10 @@ Public Class TXtelematicheTests
                    Next
                    Cerca(t, t.RadioButton2, t.RadioButton3)
                    Assert.Equal("ATTENZIONE!! Ricerca Chiusure Fiscali eseguita con successo. Le Chiusure Fiscali trovate sono state inserite nell'elenco.", Messaggi.Last)
+                   ' giorni degli anni 2000-2009 (AAMMGG con lo zero iniziale)
+                   t.DateTimePicker1.Value = #3/10/2005# : t.DateTimePicker2.Value = #3/15/2005#
+                   Assert.Empty(Cerca(t, t.RadioButton2, t.RadioButton3))
+                   Assert.Equal("ATTENZIONE!! Ricerca Chiusure Fiscali eseguita con successo. Nessuna Chiusura Fiscale trovata per la selezione inserita.", Messaggi.Last)
                End Sub)
     End Sub
 
