@@ -1,4 +1,4 @@
-' Le sei finestre di issue 8, aperte come le apre il programma e richiuse verso chi le ha aperte:
+' Le sei finestre, aperte come le apre il programma e richiuse verso chi le ha aperte:
 ' Documentazione, Estensioni, ConfiguraMail, AggiornamentoFW, Configurazione e ConfigurazioneN.
 Imports System.Reflection
 Imports telreRio

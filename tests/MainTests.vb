@@ -1,4 +1,4 @@
-' La finestra principale (issue 9): un test per lavoro, attraverso il codice di Main (istanza predefinita,
+' La finestra principale: un test per lavoro, attraverso il codice di Main (istanza predefinita,
 ' collegata via TCP alla stampante sostitutiva), poi i rami e gli errori su cui i lavori poggiano.
 Imports System.Reflection
 Imports System.Threading

@@ -1,4 +1,4 @@
-' Pannello del Tecnico (issue 4): ogni lavoro dal suo tasto, come lo raggiunge l'utente (Main, Button212, password),
+' Pannello del Tecnico: ogni lavoro dal suo tasto, come lo raggiunge l'utente (Main, Button212, password),
 ' contro la stampante sostitutiva. Ciò che la stampante tiene si vede solo dal programma: messaggi, etichette,
 ' file scritti e, per rileggere, la console SF20 del Tecnico stesso.
 Imports System.Reflection

@@ -1,4 +1,4 @@
-' Uso come ECR (issue 7), aperto da Button208 di Main col firmware vecchio (col nuovo Main apre la pagina web)
+' Uso come ECR, aperto da Button208 di Main col firmware vecchio (col nuovo Main apre la pagina web)
 ' contro la stampante sostitutiva. La finestra parla con la stampante attraverso un tramite che annota i comandi
 ' (Z, X, tasti e codice lotteria non mostrano nulla) e può sostituirne le risposte. A fine classe la stampante
 ' torna al firmware nuovo, riletto da Main.
