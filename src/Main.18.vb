@@ -40,7 +40,7 @@ Partial Public Class Main
         Dim nummaxriprova As Integer = 3
         Dim ReplyTcpIP As String = ""
         Dim received As Boolean = False
-        Dim pippo As String = ""
+        Dim NomeFileStato As String = ""
         Dim qfile As Boolean = False
         Dim scontrinooK As Boolean = True
         Dim errore_completo As String = ""
@@ -283,24 +283,24 @@ Partial Public Class Main
                                     AudioDisplay = 0 : AudioErroreGrave = 0 : AudioFineCarta = 0 : AudioSportello = 0
                                     Try
                                         If FileFineCarta = 1 Then
-                                            pippo = tOpPath & "\Fine_Carta.LOG"
-                                            qfile = System.IO.File.Exists(pippo)
-                                            If qfile Then System.IO.File.Delete(pippo)
+                                            NomeFileStato = tOpPath & "\Fine_Carta.LOG"
+                                            qfile = System.IO.File.Exists(NomeFileStato)
+                                            If qfile Then System.IO.File.Delete(NomeFileStato)
                                         End If
                                         If FileSportello = 1 Then
-                                            pippo = tOpPath & "\Sportello_Aperto.LOG"
-                                            qfile = System.IO.File.Exists(pippo)
-                                            If qfile Then System.IO.File.Delete(pippo)
+                                            NomeFileStato = tOpPath & "\Sportello_Aperto.LOG"
+                                            qfile = System.IO.File.Exists(NomeFileStato)
+                                            If qfile Then System.IO.File.Delete(NomeFileStato)
                                         End If
                                         If FileDisplay = 1 Then
-                                            pippo = tOpPath & "\Display_Non_OK.LOG"
-                                            qfile = System.IO.File.Exists(pippo)
-                                            If qfile Then System.IO.File.Delete(pippo)
+                                            NomeFileStato = tOpPath & "\Display_Non_OK.LOG"
+                                            qfile = System.IO.File.Exists(NomeFileStato)
+                                            If qfile Then System.IO.File.Delete(NomeFileStato)
                                         End If
                                         If FileErroGrave = 1 Then
-                                            pippo = tOpPath & "\Errore_Grave.LOG"
-                                            qfile = System.IO.File.Exists(pippo)
-                                            If qfile Then System.IO.File.Delete(pippo)
+                                            NomeFileStato = tOpPath & "\Errore_Grave.LOG"
+                                            qfile = System.IO.File.Exists(NomeFileStato)
+                                            If qfile Then System.IO.File.Delete(NomeFileStato)
                                         End If
                                     Catch ex As Exception
                                     End Try
@@ -322,18 +322,18 @@ Partial Public Class Main
                                                 ' This file is managed separately from the four
                                                 ' condition files and is only touched here. It is
                                                 ' created or deleted on each OK reply from an RT30.
-                                                pippo = tOpPath & "\Quasi_Fine_Carta.LOG"
-                                                qfile = System.IO.File.Exists(pippo)
+                                                NomeFileStato = tOpPath & "\Quasi_Fine_Carta.LOG"
+                                                qfile = System.IO.File.Exists(NomeFileStato)
                                                 If CodHex >= 8 Then
                                                     If Not qfile Then
                                                         lin = Date.Now.Day.ToString.Trim.PadLeft(2, "0"c) & "/" & Date.Now.Month.ToString.Trim.PadLeft(2, "0"c) & "/" & Date.Now.Year.ToString.Trim & " " & Date.Now.Hour.ToString.Trim.PadLeft(2, "0"c) & ":" & Date.Now.Minute.ToString.Trim.PadLeft(2, "0"c) & ":" & Date.Now.Second.ToString.Trim.PadLeft(2, "0"c)
-                                                        Using sw As StreamWriter = New StreamWriter(pippo)
+                                                        Using sw As StreamWriter = New StreamWriter(NomeFileStato)
                                                             sw.WriteLine(lin & " - QUASI FINE CARTA")
                                                             sw.Close()
                                                         End Using
                                                     End If
                                                 Else
-                                                    If qfile Then System.IO.File.Delete(pippo)
+                                                    If qfile Then System.IO.File.Delete(NomeFileStato)
                                                 End If
                                             Catch ex As Exception
 
@@ -489,24 +489,24 @@ Partial Public Class Main
                                     If COM_REPLY = "1A" Then
                                         Try
                                             If FileFineCarta = 1 Then
-                                                pippo = tOpPath & "\Fine_Carta.LOG"
-                                                qfile = System.IO.File.Exists(pippo)
-                                                If qfile Then System.IO.File.Delete(pippo)
+                                                NomeFileStato = tOpPath & "\Fine_Carta.LOG"
+                                                qfile = System.IO.File.Exists(NomeFileStato)
+                                                If qfile Then System.IO.File.Delete(NomeFileStato)
                                             End If
                                             If FileSportello = 1 Then
-                                                pippo = tOpPath & "\Sportello_Aperto.LOG"
-                                                qfile = System.IO.File.Exists(pippo)
-                                                If qfile Then System.IO.File.Delete(pippo)
+                                                NomeFileStato = tOpPath & "\Sportello_Aperto.LOG"
+                                                qfile = System.IO.File.Exists(NomeFileStato)
+                                                If qfile Then System.IO.File.Delete(NomeFileStato)
                                             End If
                                             If FileDisplay = 1 Then
-                                                pippo = tOpPath & "\Display_Non_OK.LOG"
-                                                qfile = System.IO.File.Exists(pippo)
-                                                If qfile Then System.IO.File.Delete(pippo)
+                                                NomeFileStato = tOpPath & "\Display_Non_OK.LOG"
+                                                qfile = System.IO.File.Exists(NomeFileStato)
+                                                If qfile Then System.IO.File.Delete(NomeFileStato)
                                             End If
                                             If FileErroGrave = 1 Then
-                                                pippo = tOpPath & "\Errore_Grave.LOG"
-                                                qfile = System.IO.File.Exists(pippo)
-                                                If qfile Then System.IO.File.Delete(pippo)
+                                                NomeFileStato = tOpPath & "\Errore_Grave.LOG"
+                                                qfile = System.IO.File.Exists(NomeFileStato)
+                                                If qfile Then System.IO.File.Delete(NomeFileStato)
                                             End If
                                         Catch ex As Exception
                                         End Try
@@ -559,15 +559,15 @@ Partial Public Class Main
 
                                         FineCarta = True : SportelloAperto = False : ErroGraveStampante = False : DisplayDisconnesso = False : StatoNonOK = True
                                         If FileFineCarta = 1 Then
-                                            pippo = tOpPath & "\Fine_Carta.LOG"
-                                            qfile = System.IO.File.Exists(pippo)
+                                            NomeFileStato = tOpPath & "\Fine_Carta.LOG"
+                                            qfile = System.IO.File.Exists(NomeFileStato)
                                             ' The file is created only when absent, so it keeps
                                             ' the time the condition was first seen rather than
                                             ' the latest repeat.
                                             If Not qfile Then
                                                 Try
                                                     lin = Date.Now.Day.ToString.Trim.PadLeft(2, "0"c) & "/" & Date.Now.Month.ToString.Trim.PadLeft(2, "0"c) & "/" & Date.Now.Year.ToString.Trim & " " & Date.Now.Hour.ToString.Trim.PadLeft(2, "0"c) & ":" & Date.Now.Minute.ToString.Trim.PadLeft(2, "0"c) & ":" & Date.Now.Second.ToString.Trim.PadLeft(2, "0"c)
-                                                    Using sw As StreamWriter = New StreamWriter(pippo)
+                                                    Using sw As StreamWriter = New StreamWriter(NomeFileStato)
                                                         sw.WriteLine(lin & " - FINE CARTA")
                                                         sw.Close()
                                                     End Using
@@ -578,19 +578,19 @@ Partial Public Class Main
 
                                         Try
                                             If FileSportello = 1 Then
-                                                pippo = tOpPath & "\Sportello_Aperto.LOG"
-                                                qfile = System.IO.File.Exists(pippo)
-                                                If qfile Then System.IO.File.Delete(pippo)
+                                                NomeFileStato = tOpPath & "\Sportello_Aperto.LOG"
+                                                qfile = System.IO.File.Exists(NomeFileStato)
+                                                If qfile Then System.IO.File.Delete(NomeFileStato)
                                             End If
                                             If FileDisplay = 1 Then
-                                                pippo = tOpPath & "\Display_Non_OK.LOG"
-                                                qfile = System.IO.File.Exists(pippo)
-                                                If qfile Then System.IO.File.Delete(pippo)
+                                                NomeFileStato = tOpPath & "\Display_Non_OK.LOG"
+                                                qfile = System.IO.File.Exists(NomeFileStato)
+                                                If qfile Then System.IO.File.Delete(NomeFileStato)
                                             End If
                                             If FileErroGrave = 1 Then
-                                                pippo = tOpPath & "\Errore_Grave.LOG"
-                                                qfile = System.IO.File.Exists(pippo)
-                                                If qfile Then System.IO.File.Delete(pippo)
+                                                NomeFileStato = tOpPath & "\Errore_Grave.LOG"
+                                                qfile = System.IO.File.Exists(NomeFileStato)
+                                                If qfile Then System.IO.File.Delete(NomeFileStato)
                                             End If
                                         Catch ex As Exception
                                         End Try
@@ -633,12 +633,12 @@ Partial Public Class Main
 
                                         SportelloAperto = True : FineCarta = False : ErroGraveStampante = False : DisplayDisconnesso = False : StatoNonOK = True
                                         If FileSportello = 1 Then
-                                            pippo = tOpPath & "\Sportello_Aperto.LOG"
-                                            qfile = System.IO.File.Exists(pippo)
+                                            NomeFileStato = tOpPath & "\Sportello_Aperto.LOG"
+                                            qfile = System.IO.File.Exists(NomeFileStato)
                                             If Not qfile Then
                                                 Try
                                                     lin = Date.Now.Day.ToString.Trim.PadLeft(2, "0"c) & "/" & Date.Now.Month.ToString.Trim.PadLeft(2, "0"c) & "/" & Date.Now.Year.ToString.Trim & " " & Date.Now.Hour.ToString.Trim.PadLeft(2, "0"c) & ":" & Date.Now.Minute.ToString.Trim.PadLeft(2, "0"c) & ":" & Date.Now.Second.ToString.Trim.PadLeft(2, "0"c)
-                                                    Using sw As StreamWriter = New StreamWriter(pippo)
+                                                    Using sw As StreamWriter = New StreamWriter(NomeFileStato)
                                                         sw.WriteLine(lin & " - SPORTELLO APERTO")
                                                         sw.Close()
                                                     End Using
@@ -649,19 +649,19 @@ Partial Public Class Main
 
                                         Try
                                             If FileFineCarta = 1 Then
-                                                pippo = tOpPath & "\Fine_Carta.LOG"
-                                                qfile = System.IO.File.Exists(pippo)
-                                                If qfile Then System.IO.File.Delete(pippo)
+                                                NomeFileStato = tOpPath & "\Fine_Carta.LOG"
+                                                qfile = System.IO.File.Exists(NomeFileStato)
+                                                If qfile Then System.IO.File.Delete(NomeFileStato)
                                             End If
                                             If FileDisplay = 1 Then
-                                                pippo = tOpPath & "\Display_Non_OK.LOG"
-                                                qfile = System.IO.File.Exists(pippo)
-                                                If qfile Then System.IO.File.Delete(pippo)
+                                                NomeFileStato = tOpPath & "\Display_Non_OK.LOG"
+                                                qfile = System.IO.File.Exists(NomeFileStato)
+                                                If qfile Then System.IO.File.Delete(NomeFileStato)
                                             End If
                                             If FileErroGrave = 1 Then
-                                                pippo = tOpPath & "\Errore_Grave.LOG"
-                                                qfile = System.IO.File.Exists(pippo)
-                                                If qfile Then System.IO.File.Delete(pippo)
+                                                NomeFileStato = tOpPath & "\Errore_Grave.LOG"
+                                                qfile = System.IO.File.Exists(NomeFileStato)
+                                                If qfile Then System.IO.File.Delete(NomeFileStato)
                                             End If
                                         Catch ex As Exception
                                         End Try
@@ -683,12 +683,12 @@ Partial Public Class Main
 
                                         DisplayDisconnesso = True : FineCarta = False : SportelloAperto = False : ErroGraveStampante = False : StatoNonOK = True
                                         If FileDisplay = 1 Then
-                                            pippo = tOpPath & "\Display_Non_OK.LOG"
-                                            qfile = System.IO.File.Exists(pippo)
+                                            NomeFileStato = tOpPath & "\Display_Non_OK.LOG"
+                                            qfile = System.IO.File.Exists(NomeFileStato)
                                             If Not qfile Then
                                                 Try
                                                     lin = Date.Now.Day.ToString.Trim.PadLeft(2, "0"c) & "/" & Date.Now.Month.ToString.Trim.PadLeft(2, "0"c) & "/" & Date.Now.Year.ToString.Trim & " " & Date.Now.Hour.ToString.Trim.PadLeft(2, "0"c) & ":" & Date.Now.Minute.ToString.Trim.PadLeft(2, "0"c) & ":" & Date.Now.Second.ToString.Trim.PadLeft(2, "0"c)
-                                                    Using sw As StreamWriter = New StreamWriter(pippo)
+                                                    Using sw As StreamWriter = New StreamWriter(NomeFileStato)
                                                         sw.WriteLine(lin & " - DISPLAY DISCONNESSO")
                                                         sw.Close()
                                                     End Using
@@ -698,19 +698,19 @@ Partial Public Class Main
                                         End If
                                         Try
                                             If FileFineCarta = 1 Then
-                                                pippo = tOpPath & "\Fine_Carta.LOG"
-                                                qfile = System.IO.File.Exists(pippo)
-                                                If qfile Then System.IO.File.Delete(pippo)
+                                                NomeFileStato = tOpPath & "\Fine_Carta.LOG"
+                                                qfile = System.IO.File.Exists(NomeFileStato)
+                                                If qfile Then System.IO.File.Delete(NomeFileStato)
                                             End If
                                             If FileSportello = 1 Then
-                                                pippo = tOpPath & "\Sportello_Aperto.LOG"
-                                                qfile = System.IO.File.Exists(pippo)
-                                                If qfile Then System.IO.File.Delete(pippo)
+                                                NomeFileStato = tOpPath & "\Sportello_Aperto.LOG"
+                                                qfile = System.IO.File.Exists(NomeFileStato)
+                                                If qfile Then System.IO.File.Delete(NomeFileStato)
                                             End If
                                             If FileErroGrave = 1 Then
-                                                pippo = tOpPath & "\Errore_Grave.LOG"
-                                                qfile = System.IO.File.Exists(pippo)
-                                                If qfile Then System.IO.File.Delete(pippo)
+                                                NomeFileStato = tOpPath & "\Errore_Grave.LOG"
+                                                qfile = System.IO.File.Exists(NomeFileStato)
+                                                If qfile Then System.IO.File.Delete(NomeFileStato)
                                             End If
                                         Catch ex As Exception
                                         End Try
@@ -764,12 +764,12 @@ Partial Public Class Main
                                             If OrCompattoVerboso > 0 Then ScriviLog(9, "     Condizione stampante : " & errore_completo, "", 0)
                                             If OrCompattoVerboso > 0 Then ScriviLog(9, "            Busy: NO, Fine Carta: NO, Sportello: CHIUSO, Display: CONNESSO, Errore grave: SI", "", 0)
 
-                                            pippo = tOpPath & "\Errore_Grave.LOG"
-                                            qfile = System.IO.File.Exists(pippo)
+                                            NomeFileStato = tOpPath & "\Errore_Grave.LOG"
+                                            qfile = System.IO.File.Exists(NomeFileStato)
                                             If Not qfile Then
                                                 Try
                                                     lin = Date.Now.Day.ToString.Trim.PadLeft(2, "0"c) & "/" & Date.Now.Month.ToString.Trim.PadLeft(2, "0"c) & "/" & Date.Now.Year.ToString.Trim & " " & Date.Now.Hour.ToString.Trim.PadLeft(2, "0"c) & ":" & Date.Now.Minute.ToString.Trim.PadLeft(2, "0"c) & ":" & Date.Now.Second.ToString.Trim.PadLeft(2, "0"c)
-                                                    Using sw As StreamWriter = New StreamWriter(pippo)
+                                                    Using sw As StreamWriter = New StreamWriter(NomeFileStato)
                                                         sw.WriteLine(lin & " - " & errore_completo)
                                                         sw.Close()
                                                     End Using
@@ -780,19 +780,19 @@ Partial Public Class Main
 
                                         Try
                                             If FileFineCarta = 1 Then
-                                                pippo = tOpPath & "\Fine_Carta.LOG"
-                                                qfile = System.IO.File.Exists(pippo)
-                                                If qfile Then System.IO.File.Delete(pippo)
+                                                NomeFileStato = tOpPath & "\Fine_Carta.LOG"
+                                                qfile = System.IO.File.Exists(NomeFileStato)
+                                                If qfile Then System.IO.File.Delete(NomeFileStato)
                                             End If
                                             If FileSportello = 1 Then
-                                                pippo = tOpPath & "\Sportello_Aperto.LOG"
-                                                qfile = System.IO.File.Exists(pippo)
-                                                If qfile Then System.IO.File.Delete(pippo)
+                                                NomeFileStato = tOpPath & "\Sportello_Aperto.LOG"
+                                                qfile = System.IO.File.Exists(NomeFileStato)
+                                                If qfile Then System.IO.File.Delete(NomeFileStato)
                                             End If
                                             If FileDisplay = 1 Then
-                                                pippo = tOpPath & "\Display_Non_OK.LOG"
-                                                qfile = System.IO.File.Exists(pippo)
-                                                If qfile Then System.IO.File.Delete(pippo)
+                                                NomeFileStato = tOpPath & "\Display_Non_OK.LOG"
+                                                qfile = System.IO.File.Exists(NomeFileStato)
+                                                If qfile Then System.IO.File.Delete(NomeFileStato)
                                             End If
                                         Catch ex As Exception
                                         End Try
@@ -945,9 +945,9 @@ completato:
             ' The file name is the serial number followed by the four-digit year, two-digit
             ' month and two-digit day, plus ".FMN". It opens with append set to False, so a
             ' later run on the same day replaces the file.
-            pippo = CartellaLOG & "\" & Matricola & Date.Now.Year.ToString.Trim & Date.Now.Month.ToString.Trim.PadLeft(2, "0"c) & Date.Now.Day.ToString.Trim.PadLeft(2, "0"c) & ".FMN"
+            NomeFileStato = CartellaLOG & "\" & Matricola & Date.Now.Year.ToString.Trim & Date.Now.Month.ToString.Trim.PadLeft(2, "0"c) & Date.Now.Day.ToString.Trim.PadLeft(2, "0"c) & ".FMN"
             Try
-                Using memowrite As StreamWriter = New StreamWriter(pippo, False)
+                Using memowrite As StreamWriter = New StreamWriter(NomeFileStato, False)
                     memowrite.Write(t09X_buf)
                     memowrite.Flush()
                     memowrite.Close()
