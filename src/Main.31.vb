@@ -21,7 +21,7 @@ Partial Public Class Main
         Dim BufStatoPaper As String = ""
         Dim BufCodAbi As String = ""
         Dim TmpStr As String = ""
-        Dim LetturaDaları As String = ""
+        Dim LetturaDa As String = ""
         Dim FileNameTemp As String = ""
         Dim FilePath As String = ""
         Dim FilePathErrors As String = ""
@@ -37,7 +37,7 @@ Partial Public Class Main
 
         If StrBufCmd.Length < 2 OrElse StrBufCmd.Substring(1, 1) <> ";" Then Protocollo = 1 : GoTo ImpostoErrore
         If StrBufCmd.Substring(0, 1).ToUpper <> "C" And StrBufCmd.Substring(0, 1).ToUpper <> "F" And StrBufCmd.Substring(0, 1).ToUpper <> "S" Then Protocollo = 1 : GoTo ImpostoErrore
-        LetturaDaları = StrBufCmd.Substring(0, 1).ToUpper
+        LetturaDa = StrBufCmd.Substring(0, 1).ToUpper
         StrBufCmd = StrBufCmd.Substring(2)
 
         PrimaPos = StrBufCmd.IndexOf(";")
@@ -98,7 +98,7 @@ Partial Public Class Main
         BufTmpLinea = ""
         BufStatoPaper = ""
 
-        If LetturaDaları = "S" Then
+        If LetturaDa = "S" Then
             DBArr(8) = ""
             DBArr(9) = ""
             DBArr(10) = ""
@@ -343,7 +343,7 @@ PaperOK2:
 
         DBArr(16) = b.ToString.Trim     'Ultimo scontrino fiscale
 
-        If LetturaDaları = "S" Then
+        If LetturaDa = "S" Then
             DBArr(5) = "0"
             DBArr(6) = "0"
             DBArr(7) = "0"
@@ -401,7 +401,7 @@ PaperOK2:
                             FileLeftInRt = FileLeftInRt - 1
                             QuantiLetti = QuantiLetti + 1
 
-                            If LetturaDaları = "C" Then
+                            If LetturaDa = "C" Then
                                 If QuantiLetti = 5 Then Closecom = False
                             Else
                                 If QuantiLetti = 10 Then Closecom = False
@@ -442,7 +442,7 @@ PaperOK2:
 
 Costruisco:
 
-        If LetturaDaları = "C" Then
+        If LetturaDa = "C" Then
             If TipoFileXMLoTXT = 0 Then
                 StrTmp = "MATRICOLA" & " = " + DBArr(1) + vbCrLf
                 StrTmp += "STATO" & " = " + DBArr(4) + vbCrLf
@@ -464,7 +464,7 @@ Costruisco:
             GoTo ScrivoToFile
         End If
 
-        If LetturaDaları = "S" Then
+        If LetturaDa = "S" Then
             If TipoFileXMLoTXT = 0 Then
                 StrTmp = "MATRICOLA" & " = " + DBArr(1) + vbCrLf
                 StrTmp += "PROSSIMO AZZERAMENTO" & " = " + DBArr(14) + vbCrLf
@@ -480,7 +480,7 @@ Costruisco:
             GoTo ScrivoToFile
         End If
 
-        If LetturaDaları = "F" Then
+        If LetturaDa = "F" Then
             If TipoFileXMLoTXT = 0 Then
                 StrTmp = "VERSIONE TelreRio" & " = " + DBArr(17) + vbCrLf
                 StrTmp += "MODELLO" & " = " + DBArr(0) + vbCrLf
