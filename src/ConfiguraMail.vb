@@ -37,7 +37,7 @@ Public Class ConfiguraMail
 
     ''' <summary>
     ''' Writes all five keys, each line ended by CRLF, because LoadMail discards the whole file when
-    ''' one key is missing and needs a line break after the last value.
+    ''' one key is missing.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\click.wav")

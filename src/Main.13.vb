@@ -470,14 +470,13 @@ Partial Public Class Main
                         Else    ' Lettura Aliquote IVA per Reparto
                             ' ContaP 3 to 22 is department 1 to 20, stored at AlIVA(ContaP - 3).
                             ' The first field is skipped, and the second is a 1-based index into
-                            ' aVAT, e.g. "2" gives aVAT(1). Only the old VAT layout fills aVAT, so
-                            ' with ModelloNewFW every AlIVA gets 0.
+                            ' the rates, e.g. "2" gives aVAT(1), or aNewVAT(1) with ModelloNewFW.
                             iPosIniz = InStr(1, cCampoDato, "/", CompareMethod.Text)
                             If iPosIniz > 0 Then
                                 cCampoDato = cCampoDato.Substring(iPosIniz)
                                 iPosIniz = InStr(1, cCampoDato, "/", CompareMethod.Text)
                                 If iPosIniz > 0 Then
-                                    AlIVA(ContaP - 3) = aVAT(Convert.ToInt16(cCampoDato.Substring(0, iPosIniz - 1)) - 1)
+                                    AlIVA(ContaP - 3) = If(ModelloNewFW, aNewVAT, aVAT)(Convert.ToInt16(cCampoDato.Substring(0, iPosIniz - 1)) - 1)
                                 End If
                             End If
                         End If

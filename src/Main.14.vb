@@ -382,11 +382,9 @@ Partial Public Class Main
                                             TestoApp = TestoApp.Substring(index)
                                             index = InStr(1, TestoApp, "/", CompareMethod.Text)
                                             If index > 0 Then
-                                                ' The second field is a 1-based slot in aVAT, so "3"
-                                                ' reads aVAT(2). Only the old-firmware e/ reply
-                                                ' fills aVAT, so on new firmware every AlIVA entry
-                                                ' gets 0.
-                                                AlIVA(indice - 3) = aVAT(Convert.ToInt16(TestoApp.Substring(0, index - 1)) - 1)
+                                                ' The second field is a 1-based slot in the rates, so
+                                                ' "3" reads aVAT(2), or aNewVAT(2) on new firmware.
+                                                AlIVA(indice - 3) = If(ModelloNewFW, aNewVAT, aVAT)(Convert.ToInt16(TestoApp.Substring(0, index - 1)) - 1)
                                             End If
 
                                         End If

@@ -383,10 +383,10 @@ ErrScontrino:
                 End Try
             Else
                 ' All spaces are removed, including spaces inside values such as the password.
-                ' Each line break becomes '|', which ends a value, so the last line also needs a
-                ' trailing line break.
+                ' Each line break, CRLF or LF, becomes '|', which ends a value. One more '|' ends
+                ' a last line that has no line break.
                 Buffer = Buffer.Replace(" ", "")
-                Buffer = Buffer.Replace(vbCrLf, "|")
+                Buffer = Buffer.Replace(vbCrLf, vbLf).Replace(vbLf, "|") & "|"
 
                 ' MITTENTE 
                 Ind = Buffer.IndexOf("mittente:")
@@ -630,9 +630,10 @@ ErrScontrino:
                 End Try
 
                 If Eseguito = False Then GoTo ErrScontrino
+                If RitornaCom.Length < 9 OrElse RitornaCom.Substring(0, 2) <> "00" Then GoTo ErrScontrino
 
-                ' The first 9 characters of each chunk reply are the header. The Base64 chunk
-                ' follows, up to the next '/'.
+                ' The first 9 characters of each chunk reply are the header, with "00" meaning
+                ' success. The Base64 chunk follows, up to the next '/'.
                 bStringa = RitornaCom.Substring(9)
                 P = bStringa.IndexOf("/") : If P > -1 Then
                     bStringa = bStringa.Substring(0, P)

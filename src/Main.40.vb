@@ -325,7 +325,7 @@ Partial Public Class Main
                                             TestoApp = TestoApp.Substring(index)
                                             index = InStr(1, TestoApp, "/", CompareMethod.Text)
                                             If index > 0 Then
-                                                AlIVA(indice - 3) = aVAT(Convert.ToInt16(TestoApp.Substring(0, index - 1)) - 1)
+                                                AlIVA(indice - 3) = If(ModelloNewFW, aNewVAT, aVAT)(Convert.ToInt16(TestoApp.Substring(0, index - 1)) - 1)
                                             End If
 
                                         End If

@@ -474,10 +474,9 @@ Partial Public Class Main
                                 j = InStr(1, cValore, "/", vbTextCompare)
                                 If j > 0 Then
 
-                                    ' The code is 1-based, e.g. code 2 reads aVAT(1). Department 1
-                                    ' goes to AlIVA(0). aVAT is filled only on the old-firmware
-                                    ' path. Otherwise it still holds the zeros set at the start.
-                                    AlIVA(iElab - 3) = aVAT(Convert.ToInt16(cValore.Substring(0, j - 1)) - 1)
+                                    ' The code is 1-based, e.g. code 2 reads aVAT(1), or aNewVAT(1) on
+                                    ' the new firmware. Department 1 goes to AlIVA(0).
+                                    AlIVA(iElab - 3) = If(ModelloNewFW, aNewVAT, aVAT)(Convert.ToInt16(cValore.Substring(0, j - 1)) - 1)
 
                                 End If
                             End If

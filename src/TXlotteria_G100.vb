@@ -1173,7 +1173,8 @@ Fine:
 
                             If RispLotZ = "51" Then
                                 ' Setting the counter to the line count makes Next step past the
-                                ' end, so a "51" stops reading further lines.
+                                ' end, so a "51" stops reading further lines and its reply is not
+                                ' parsed.
                                 NumTxLot = NumLineeResp
                             Else
                                 TentaInvioXML = True
@@ -1191,7 +1192,7 @@ Fine:
                                 GoTo ErroreRicerca
                             End If
 
-                        Else
+                        ElseIf NumTxLot < NumLineeResp Then
                             ttry = 5
                             line = RispostaSingleCMD
                             If line.Length < 10 Then
@@ -2254,7 +2255,7 @@ ErroreRicerca:
             Dim NomeFilePrec As String = ""
             Dim IndFile As Integer = 0
             Dim IndTX As Integer = 0
-            Dim IndEsito As Integer = 0
+            Dim IndEsito As Integer = -1
             Dim TipoEsito As String = ""
             Dim IndLista As Integer = 0
             Dim NomeFileEsito As String = ""
@@ -2337,7 +2338,7 @@ ErroreRicerca:
                             End Try
                         End If
 
-                        If TipoAzzeramento.Contains("S") Then
+                        If TipoAzzeramento.Contains("S") And IndEsito > -1 Then
                             Base64 = FileBase64(IndEsito)
                             If Base64.Length > 0 Then
                                 Base64 = Base64.Replace("-", "+")

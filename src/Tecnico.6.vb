@@ -2913,7 +2913,7 @@ fr333:              Dim rit333 As Boolean = False
                             LockKey = False
                             TastoSeloTec = 0
                             SettaColoreTastiTec()
-                            Exit Sub
+                            GoTo FineErrore
                         Else
                             procReturn3334.Close()
                             procReturn3334.Dispose()
@@ -3049,7 +3049,9 @@ InviaBarLin:
                     impres = file_per_dim.HorizontalResolution
                     imprebis = file_per_dim.VerticalResolution
                     ' A width or height of exactly 512 is accepted only on models whose name
-                    ' contains HYDRA, RT30 or DCR. Other models stop at BarErrr.
+                    ' contains HYDRA, RT30 or DCR. Other models stop at BarErrr, as does any
+                    ' logo larger than the 512 rows of Buffer_riga.
+                    If larghezza > 512 Or altezza > 512 Then GoTo BarErrr
                     If larghezza = 512 Or altezza = 512 Then
                         If Modello.ToUpper.Contains("HYDRA") = False And Modello.ToUpper.Contains("RT30") = False And Modello.ToUpper.Contains("DCR") = False Then
                             GoTo BarErrr
@@ -3116,10 +3118,10 @@ InviaBarLin:
                     ' The saved BMP stores its rows from the bottom up. rigaBuffer therefore
                     ' starts at the last row and counts down, so Buffer_riga(0) ends up
                     ' holding the top row, and the loop stops once row 0 is filled. Each row
-                    ' takes LarghezzaBinData consecutive bytes. BMP rows are padded to a
-                    ' multiple of 4 bytes, so rows line up only when width / 8 is a multiple
-                    ' of 4. For example, width 384 gives 48 bytes per row and lines up, while
-                    ' width 200 gives 25 bytes against a stored row of 28.
+                    ' takes LarghezzaBinData bytes. BMP rows are padded to a multiple of 4
+                    ' bytes, and the padding is skipped. For example, width 384 gives 48
+                    ' bytes per row with no padding, while width 200 gives 25 bytes against a
+                    ' stored row of 28.
                     While bwrk = True
                         valore = immagine_binaria(p1 + ip2)
                         ' Each byte becomes two uppercase hex digits. For example, 5 becomes
@@ -3141,6 +3143,7 @@ InviaBarLin:
                         ip2 = ip2 + 1
                         If ip = (LarghezzaBinData - 1) Then
                             ip = 0
+                            ip2 = ip2 + (4 - LarghezzaBinData Mod 4) Mod 4
                             If rigaBuffer = 0 Then
                                 bwrk = False
                             Else

@@ -565,6 +565,7 @@ Partial Public Class UsoComeECR
                                 If BloccaAudio = False Then : My.Computer.Audio.Stop() : End If
                                 j = j - 1
                             End If
+                            If Ritorno = "1A" Or Ritorno = cPaperEnd Or Ritorno = cSpoOpen Or Ritorno = cDispNok Then Continue For
                             ' Called with the status before the error dialogs, which display
                             ' MsgCodice and MsgDescrizione.
                             DammiPostaction(Ritorno)
@@ -1032,6 +1033,7 @@ Partial Public Class UsoComeECR
                             If BloccaAudio = False Then : My.Computer.Audio.Stop() : End If
                             j = j - 1
                         End If
+                        If Ritorno = "1A" Or Ritorno = cPaperEnd Or Ritorno = cSpoOpen Or Ritorno = cDispNok Then Continue For
                         DammiPostaction(Ritorno)
                         Me.Cursor = System.Windows.Forms.Cursors.Default
                         If BloccaAudio = False Then : My.Computer.Audio.Play(AppPath & "\audio\ERRORE.wav") : End If

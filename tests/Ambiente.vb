@@ -173,6 +173,8 @@ Public Module Ambiente
     Public ReadOnly Comandi As New List(Of String)
     ''' <summary>Risposte sostituite dal tramite: comando (inizio, senza la "/" iniziale) -> risposta.</summary>
     Public ReadOnly Guasti As New Dictionary(Of String, String)
+    ''' <summary>Chiavi di Guasti che valgono per un solo comando, come una stampante che si riprende.</summary>
+    Public ReadOnly GuastiUnaVolta As New List(Of String)
     Private tramite As TcpListener
 
     Public Function PortaTramite() As Integer
@@ -199,7 +201,9 @@ Public Module Ambiente
                     Dim cmd = Text.Encoding.UTF8.GetString(buf, 0, n), g As String
                     SyncLock Comandi
                         Comandi.Add(cmd)
-                        g = Guasti.Where(Function(x) cmd.TrimStart("/"c).StartsWith(x.Key)).Select(Function(x) x.Value).FirstOrDefault()
+                        Dim k = Guasti.Keys.FirstOrDefault(Function(x) cmd.TrimStart("/"c).StartsWith(x))
+                        g = If(k Is Nothing, Nothing, Guasti(k))
+                        If k IsNot Nothing AndAlso GuastiUnaVolta.Remove(k) Then Guasti.Remove(k)
                     End SyncLock
                     If g Is Nothing Then
                         b.Write(buf, 0, n)

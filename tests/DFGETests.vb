@@ -467,10 +467,12 @@ Public Class DFGETests
     Public Sub Lotteria_codici_51_59_e_53_nella_ricerca_e_nello_scarico()
         Pronto()
         Esegui(Sub()
-                   Guasti.Clear() : Guasti("z/2/0/4/") = "51/00/00/"
+                   ' La chiusura 3 dice di avere due righe, e la seconda risponde 51: la ricerca finisce senza errore.
+                   Guasti.Clear() : Guasti("z/2/0/4/") = "51/00/00/" : Guasti("z/3/0/4/") = "00/00/02/3/010126/1///2/"
                    Dim l = CType(ConGuasti(AddressOf ApriLotteria), TXlotteria_G100)
                    Cerca(l, l.RadioButton3)
                    Assert.Equal({"1", "3"}, Righe(l).Select(Function(r) r.Split(";"c)(0)))
+                   Assert.StartsWith("ATTENZIONE!! Ricerca file Lotteria per Azzeramento eseguita con successo.", Messaggi.Last)
                    For Each c In {"51", "59", "53"}
                        Guasti.Clear() : Guasti(If(c = "53", "*/", ",/101/")) = c & "/00/00/"
                        Messaggi.Clear()

@@ -463,9 +463,21 @@ Public Class MainTests
                    Dim pdf = CStr(Campo("PathNomeFilePDF"))
                    Assert.StartsWith(Path.Combine(Cartella, "Scontrini_Elettronici", Matricola & "_"), pdf.Replace("\", "/"))
                    Assert.StartsWith("%PDF", File.ReadAllText(pdf))
+                   Dim codice = M.TextBox2.Text
                    M.TextBox2.Text = "NONCE0000"    ' codice mai inviato: la stampante risponde 51
                    M.btnDownloadTicket.PerformClick()
                    Assert.Contains("Dati su SD non trovati", Messaggi.Last)
+                   ' Un pezzo del PDF rifiutato dalla stampante (attraverso il tramite): lo scarico non riesce.
+                   Try
+                       PortaUDP = PortaTramite() : FermaMain() : RileggiStampante() : Collegato()
+                       Guasti("*/") = "53/00/00/" : GuastiUnaVolta.Add("*/")
+                       M.TextBox2.Text = codice
+                       M.btnDownloadTicket.PerformClick()
+                       Assert.Contains("Richiesta a RT di lettura del PDF Dello Scontrino Elettronico fallita!", Messaggi.Last)
+                   Finally
+                       Guasti.Clear() : PortaUDP = Porta : FermaMain() : RileggiStampante()
+                   End Try
+                   Collegato()
                End Sub)
     End Sub
 
@@ -497,6 +509,18 @@ Public Class MainTests
                 Assert.Contains("cliente@prova.it", posta.ToString)
                 Assert.Contains("Scontrino Elettronico", posta.ToString)
                 Assert.Contains("content-type: application/pdf; name=" & Matricola & "_", posta.ToString)
+                posta.Clear()
+            End SyncLock
+            ' Lo stesso file scritto a mano, con i soli LF e senza l'ultimo a capo.
+            File.WriteAllText(Path.Combine(Cartella, "Mail_parametri.ini"), "mittente: cassa@prova.it" & vbLf & "username: cassa" & vbLf & "password: x" & vbLf & "smtp: 127.0.0.1" & vbLf & "porta: " & porta)
+            Esegui(Sub()
+                       M.TextBox3.Text = "altro@prova.it"
+                       M.Button6.PerformClick()
+                       Assert.Contains("eseguito con successo!", Messaggi.Last)
+                   End Sub)
+            Thread.Sleep(500)
+            SyncLock posta
+                Assert.Contains("altro@prova.it", posta.ToString)
             End SyncLock
         Finally
             smtp.Kill()

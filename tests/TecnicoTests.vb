@@ -189,6 +189,19 @@ Public Class TecnicoTests
                    T.Button18.PerformClick()
                    Assert.Contains("REPARTO1=" & nome & ";", File.ReadAllText(conf))
                    Assert.Equal("123", Campo(SF20("B/30/"), 1))
+                   ' Un logo più alto delle 512 righe è rifiutato, e l'invio della configurazione prosegue. Il file è
+                   ' un PNG: Mono non legge la risoluzione di un BMP, che il programma copia.
+                   Using b As New Drawing.Bitmap(8, 600)
+                       b.SetResolution(96, 96)
+                       b.Save(Path.Combine(dir, "BMP01.BMP"), Drawing.Imaging.ImageFormat.Png)
+                   End Using
+                   Messaggi.Clear()
+                   FileScelto = conf
+                   T.Button403.PerformClick()
+                   T.Button18.PerformClick()
+                   File.Delete(Path.Combine(dir, "BMP01.BMP"))
+                   Assert.True(Detto("Scrittura del logo in posizione 0 non riuscita!"), String.Join(" | ", Messaggi))
+                   Assert.True(Detto("Invio configurazione alla stampante eseguito con successo"))
                    ' Il file letto ha intestazioni e cortesie vuote (non si leggono): la stampante riparte com'era.
                    FermaStampante()
                    AvviaStampante("new")

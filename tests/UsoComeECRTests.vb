@@ -296,6 +296,14 @@ Public Class UsoComeECRTests
                                  "ATTENZIONE!! Invio dati RESO MERCE a stampante non riuscito! Codice: 8 - Il reparto non esiste! Il Documento di reso è stato aperto sulla RT. Si vuole annullare il documento di reso in ERRORE?",
                                  "ATTENZIONE!! Invio comandi per RESO MERCE eseguito con successo!"}, Messaggi.Where(Function(s, i) i Mod 2 = 1))
                    Assert.Contains("+/", Inviati())
+                   ' Fine carta su una riga: chiuso il messaggio la riga si ripete e il reso riesce.
+                   Guasti("3/N/") = "2C/00/00/" : GuastiUnaVolta.Add("3/N/")
+                   Messaggi.Clear()
+                   Compila(u, 1, u.RadioButton2, "", "", iva22:="1", rep22:="1")
+                   u.Button19.PerformClick()
+                   Assert.Equal({"ATTENZIONE!! Fine Carta. Inserire la carta e premere OK per riprovare!",
+                                 "ATTENZIONE!! Invio comandi per RESO MERCE eseguito con successo!"}, Messaggi.Skip(1))
+                   Assert.Equal(2, Inviati().Count(Function(c) c.StartsWith("3/N/")))
                    Chiudi(u)
                End Sub)
     End Sub
@@ -337,6 +345,14 @@ Public Class UsoComeECRTests
                                  "ATTENZIONE!! Invio comandi per ANNULLO eseguito con successo!"}, Messaggi)
                    Assert.Equal({"+/1/" & Giorno & "/5/12//99MEX012345//", "3/V/ANNULLO IVA 22%//1.00/12.50/1/22///", "5/1/0////",
                                  "+/1/" & Giorno & "/////POS/", "3/V/ANNULLO IVA 10%//1.00/5.00/2/10///", "5/1/0////"}, Inviati())
+                   ' Sportello aperto su una riga: chiuso il messaggio la riga si ripete e l'annullo riesce.
+                   Guasti("3/V/") = "33/00/00/" : GuastiUnaVolta.Add("3/V/")
+                   Messaggi.Clear()
+                   Compila(u, 2, u.RadioButton2, "", "", iva10:="5", rep10:="2")
+                   u.Button19.PerformClick()
+                   Assert.Equal({"ATTENZIONE!! Sportello aperto. Chiudere lo sportello e premere OK per riprovare!",
+                                 "ATTENZIONE!! Invio comandi per ANNULLO eseguito con successo!"}, Messaggi.Skip(1))
+                   Assert.Equal(2, Inviati().Count(Function(c) c.StartsWith("3/V/")))
                    Chiudi(u)
                End Sub)
     End Sub
