@@ -2910,9 +2910,6 @@ fr333:              Dim rit333 As Boolean = False
                             Catch Err45 As Exception
 
                             End Try
-                            LockKey = False
-                            TastoSeloTec = 0
-                            SettaColoreTastiTec()
                             GoTo FineErrore
                         Else
                             procReturn3334.Close()

@@ -11,8 +11,7 @@ Public Class AvvioTests
                    Dim m = Global.telreRio.My.MyProject.Forms.Main
                    m.Show()
                    Assert.Equal(" telreRio versione 5.9.8", m.Text)
-                   Dim campo = Function(nome As String) CBool(GetType(Main).GetField(nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(m))
-                   Assert.True(Attendi(Function() StampanteConnessa AndAlso campo("RichiestaDatiIniziali") AndAlso Not campo("RichiestaDatiInCorso"), 60), "Main non legge i dati iniziali della stampante")
+                   Assert.True(Attendi(AddressOf DatiLetti, 60), "Main non legge i dati iniziali della stampante")
                    Assert.Equal(3, CommType)
                    Assert.NotEqual("", Matricola)
                    Assert.Contains(Matricola, m.Label2.Text)
@@ -24,9 +23,7 @@ Public Class AvvioTests
         Try
             Esegui(Sub()
                        FermaMain() : RileggiStampante()
-                       Dim m = Global.telreRio.My.MyProject.Forms.Main
-                       Dim campo = Function(nome As String) CBool(GetType(Main).GetField(nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(m))
-                       Assert.True(Attendi(Function() StampanteConnessa AndAlso campo("RichiestaDatiIniziali") AndAlso Not campo("RichiestaDatiInCorso"), 60), "Main non rilegge i dati iniziali")
+                       Assert.True(Attendi(AddressOf DatiLetti, 60), "Main non rilegge i dati iniziali")
                    End Sub)
             Assert.Equal(10, AlIVA(0))
             Assert.Contains("Richiesta Dati Iniziali eseguita con successo!", Text.Encoding.UTF8.GetString(File.ReadAllBytes(log).Skip(CInt(letto)).ToArray()))
@@ -34,6 +31,12 @@ Public Class AvvioTests
             Reparto(1, 1) : Reparto(2, 2)
         End Try
     End Sub
+
+    ''' <summary>Main collegato, coi dati iniziali letti.</summary>
+    Private Shared Function DatiLetti() As Boolean
+        Dim campo = Function(nome As String) CBool(GetType(Main).GetField(nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Global.telreRio.My.MyProject.Forms.Main))
+        Return StampanteConnessa AndAlso campo("RichiestaDatiIniziali") AndAlso Not campo("RichiestaDatiInCorso")
+    End Function
 
     ''' <summary>Cambia l'aliquota (posto nella tabella, da 1) di un reparto direttamente sulla stampante sostitutiva.</summary>
     Private Shared Sub Reparto(n As Integer, iva As Integer)
