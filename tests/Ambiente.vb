@@ -57,6 +57,20 @@ Public Module Ambiente
         t.IsBackground = True
         t.Start()
         pronto.WaitOne()
+        AddHandler AppDomain.CurrentDomain.DomainUnload, AddressOf FermaFinestre
+    End Sub
+
+    ''' <summary>
+    ''' A fine test, prima che Mono scarichi il dominio e ne interrompa i thread, ferma il thread delle finestre in
+    ''' un'attesa: interrotto mentre disegnava (dentro GDI+), lo scaricamento restava fermo e i risultati non si scrivevano.
+    ''' </summary>
+    Private Sub FermaFinestre(sender As Object, e As EventArgs)
+        Dim fermo As New ManualResetEvent(False)
+        uiForm.BeginInvoke(New Action(Sub()
+                                          fermo.Set()
+                                          Thread.Sleep(Timeout.Infinite)
+                                      End Sub))
+        fermo.WaitOne(5000)
     End Sub
 
     ''' <summary>Chiude i MsgBox aperti annotandone il testo, come farebbe l'utente.</summary>
