@@ -155,12 +155,15 @@ ErrScontrino:
             Exit Sub
         End If
 
-        ' An existing file is removed first. If that fails, FileMode.Create below still truncates
-        ' it.
+        ' An existing file is removed first. If that fails, for example because the file is open
+        ' in a viewer, the PDF is not written.
         Try
             If IO.File.Exists(percorso_file) = True Then IO.File.Delete(percorso_file)
         Catch ex As Exception
-
+            If BloccaAudio = False Then My.Computer.Audio.Play(AppPath & "\audio\ERRORE.wav")
+            MsgBox("ATTENZIONE!! Impossibile sostituire il file " & percorso_file & "! Chiudere il file e riprovare...", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Errore")
+            If BloccaAudio = False Then My.Computer.Audio.Stop()
+            Exit Sub
         End Try
 
         Dim MaxRow As Integer = 0

@@ -2437,8 +2437,12 @@ ErroreRicerca:
             Loop
 
             ' Only a transmitted (S) download names the reply file in the message.
-            If Not TipoAzzeramento.Contains("S") Then
+            If ErrSalva Then
+                Messaggio = "Attenzione!! Errore durante il salvataggio del file XML DCL10 Lotteria dell'Azzeramento " & chiusuraRX & "! Si prega di riprovare..."
+            ElseIf Not TipoAzzeramento.Contains("S") Then
                 Messaggio = "Attenzione!! Lettura e salvataggio del file XML DCL10 Lotteria dell'Azzeramento " & chiusuraRX & " eseguito con successo. Il file XML è stato salvato nella cartella XML\" & Matricola & " con il nome " & NomeFileXML
+            ElseIf ErrSalvaEsito Then
+                Messaggio = "Attenzione!! Il file XML DCL10 Lotteria dell'Azzeramento " & chiusuraRX & " è stato salvato nella cartella XML\" & Matricola & " con il nome " & NomeFileXML & ", ma si è verificato un errore durante il salvataggio della risposta dell'A.d.E! Si prega di riprovare..."
             Else
                 Messaggio = "Attenzione!! Lettura e salvataggio del file XML DCL10 Lotteria dell'Azzeramento " & chiusuraRX & " eseguito con successo. Il file XML trasmesso è stato salvato nella cartella XML\" & Matricola & " con il nome " & NomeFileXML & " e la risposta dell'A.d.E con il nome " & NomeFileEsito
             End If

@@ -201,14 +201,15 @@ Partial Public Class Tecnico
                         cc = cc.Substring(0, (posizion - 1)).Trim
                         ' "HEADER1=" is 8 characters long. A line with nothing after it keeps
                         ' an empty text and flag "0". The text field is not trimmed, so its
-                        ' leading spaces reach the printer, while the flag is trimmed.
+                        ' leading spaces reach the printer, while the flag is trimmed. A "/"
+                        ' in the text becomes cTilde, as in the categories.
                         If cc.Length > 8 Then
                             cc = cc.Substring(8)
                             posizion = InStr(1, cc, ";", CompareMethod.Text)
                             If posizion = 0 Then
                                 GoTo ErroreConfigurazione
                             Else
-                                pHeader(nIntestazioni) = cc.Substring(0, (posizion - 1))
+                                pHeader(nIntestazioni) = Replace(cc.Substring(0, (posizion - 1)), "/", cTilde)
                                 cc = cc.Substring(posizion)
                                 posizion = InStr(1, cc, ";", CompareMethod.Text)
                                 If posizion = 0 Then
@@ -254,7 +255,7 @@ Partial Public Class Tecnico
                             If posizion = 0 Then
                                 GoTo ErroreConfigurazione
                             Else
-                                pFooter(nFooter) = cc.Substring(0, (posizion - 1))
+                                pFooter(nFooter) = Replace(cc.Substring(0, (posizion - 1)), "/", cTilde)
                                 cc = cc.Substring(posizion)
                                 posizion = InStr(1, cc, ";", CompareMethod.Text)
                                 If posizion = 0 Then
@@ -376,14 +377,15 @@ Partial Public Class Tecnico
                         GoTo ErroreConfigurazione
                     Else
                         cc = cc.Substring(0, (posizion - 1)).Trim
-                        ' New firmware needs at least 36 fields on this line. The first 12 are
-                        ' rates, with comma turned into dot and ".00" added when there is no
-                        ' dot and the rate is shorter than 3 characters. For example, "22"
-                        ' becomes "22.00", "4,5" becomes "4.5" and "100" stays "100". Fields
-                        ' 12 to 35 are copied trimmed. All 36 are joined with "/", ending in
-                        ' "/".
+                        ' New firmware needs at least 36 fields on this line, and a shorter
+                        ' line refuses the file. The first 12 are rates, with comma turned
+                        ' into dot and ".00" added when there is no dot and the rate is
+                        ' shorter than 3 characters. For example, "22" becomes "22.00", "4,5"
+                        ' becomes "4.5" and "100" stays "100". Fields 12 to 35 are copied
+                        ' trimmed. All 36 are joined with "/", ending in "/".
                         cc = cc.Substring(13)
                         Dim compass() As String = cc.Split(";"c)
+                        If compass.Length < 36 Then GoTo ErroreConfigurazione
                         Dim aliqutot As String = ""
                         Aliquote(0) = ""
                         For x = 0 To 11
@@ -1322,7 +1324,7 @@ frCategorie:
             Label242.Text = "Invio Intestazioni in corso..."
             My.Application.DoEvents()
             ' Each of the 8 header lines goes out as its flag followed by its text. Header
-            ' texts are sent as read, so they keep their leading spaces.
+            ' texts keep their leading spaces.
             Comando = "H/" + pHeaderF(0).ToString.Trim + "/" + pHeader(0) + "/" + pHeaderF(1).ToString.Trim + "/" + pHeader(1) + "/" + pHeaderF(2).ToString.Trim + "/" + pHeader(2) + "/" + pHeaderF(3).ToString.Trim + "/" + pHeader(3) + "/" + pHeaderF(4).ToString.Trim + "/" + pHeader(4) + "/" + pHeaderF(5).ToString.Trim + "/" + pHeader(5) + "/" + pHeaderF(6).ToString.Trim + "/" + pHeader(6) + "/" + pHeaderF(7).ToString.Trim + "/" + pHeader(7) + "/"
             K2 = 10
 ' Every send step below follows this pattern. K2 starts at 10, and each "1A" reply waits 50 ms and

@@ -425,6 +425,12 @@ Public Class DFGETests
                    Assert.Contains("<Progressivo>1</Progressivo>", File.ReadAllText(Path.Combine(cartellaXml, "lotteria_DCL10_1_01_TX_" & d1 & ".xml")))
                    Assert.Contains("<Esito>AC</Esito>", File.ReadAllText(Path.Combine(cartellaXml, "lotteria_DCL10_1_01_Esito_" & d1 & ".xml")))
                    Assert.Contains("<Progressivo>3</Progressivo>", File.ReadAllText(Path.Combine(cartellaXml, "lotteria_DCL10_3_01_NOTX_" & d3 & ".xml")))
+                   ' Un file che non si può scrivere (una cartella col suo nome) è detto, non dato per salvato.
+                   File.Delete(Path.Combine(cartellaXml, "lotteria_DCL10_3_01_NOTX_" & d3 & ".xml"))
+                   Directory.CreateDirectory(Path.Combine(cartellaXml, "lotteria_DCL10_3_01_NOTX_" & d3 & ".xml"))
+                   Messaggi.Clear()
+                   l.Button1.PerformClick()
+                   Assert.Equal("Attenzione!! Errore durante il salvataggio del file XML DCL10 Lotteria dell'Azzeramento 3! Si prega di riprovare...", Messaggi.Last)
                End Sub)
     End Sub
 

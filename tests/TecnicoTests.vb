@@ -113,8 +113,9 @@ Public Class TecnicoTests
                End Sub)
     End Sub
 
-    ''' <summary>Dopo ogni test il Tecnico è chiuso e le finestre di scelta file non hanno più risposta di qui.</summary>
+    ''' <summary>Dopo ogni test il Tecnico è chiuso, Main si ricollega alla stampante senza tramite e le finestre di scelta file non hanno più risposta di qui.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
+        PortaUDP = Porta
         Chiudi()
         Esegui(Sub()
                    If rispostaFile IsNot Nothing Then rispostaFile.Dispose()
@@ -165,6 +166,10 @@ Public Class TecnicoTests
         If Directory.Exists(dir) Then Directory.Delete(dir, True)
         Directory.CreateDirectory(dir)
         Dim conf = Path.Combine(dir, "Configurazione.TXT"), nome = "PROVA " & DateTime.Now.ToString("HHmmss")
+        ' Il Tecnico si collega, all'apertura, al tramite che annota i comandi: Main, che all'avvio rilegge la porta, è già su.
+        Apri()
+        Chiudi()
+        PortaUDP = PortaTramite()
         Apri()
         Esegui(Sub()
                    FileScelto = conf
@@ -191,17 +196,34 @@ Public Class TecnicoTests
                    Assert.Equal("123", Campo(SF20("B/30/"), 1))
                    ' Un logo più alto delle 512 righe è rifiutato, e l'invio della configurazione prosegue. Il file è
                    ' un PNG: Mono non legge la risoluzione di un BMP, che il programma copia.
+                   ' Una "/" in un'intestazione o una cortesia va come "~", senza spostare i campi del comando.
                    Using b As New Drawing.Bitmap(8, 600)
                        b.SetResolution(96, 96)
                        b.Save(Path.Combine(dir, "BMP01.BMP"), Drawing.Imaging.ImageFormat.Png)
                    End Using
+                   testo = File.ReadAllText(conf)
+                   File.WriteAllText(conf, testo.Replace("HEADER1=" & vbCrLf, "HEADER1=VIA ROMA 1/A;1;" & vbCrLf).Replace("FOOTER1=" & vbCrLf, "FOOTER1=GRAZIE/CIAO;1;0;" & vbCrLf))
                    Messaggi.Clear()
+                   SyncLock Comandi
+                       Comandi.Clear()
+                   End SyncLock
                    FileScelto = conf
                    T.Button403.PerformClick()
                    T.Button18.PerformClick()
                    File.Delete(Path.Combine(dir, "BMP01.BMP"))
                    Assert.True(Detto("Scrittura del logo in posizione 0 non riuscita!"), String.Join(" | ", Messaggi))
                    Assert.True(Detto("Invio configurazione alla stampante eseguito con successo"))
+                   SyncLock Comandi
+                       Assert.Contains(Comandi, Function(c) c.Contains("H/1/VIA ROMA 1~A/0//"))
+                       Assert.Contains(Comandi, Function(c) c.Contains("#/1/GRAZIE~CIAO/0/0//0/"))
+                   End SyncLock
+                   ' Una riga ALIQUOTE_IVA con meno di 36 campi rifiuta il file.
+                   File.WriteAllText(conf, Text.RegularExpressions.Regex.Replace(testo, "ALIQUOTE_IVA=[^\r\n]*", "ALIQUOTE_IVA=22;10;"))
+                   Messaggi.Clear()
+                   FileScelto = conf
+                   T.Button403.PerformClick()
+                   T.Button18.PerformClick()
+                   Assert.True(Detto("File di configurazione corrotto!"), String.Join(" | ", Messaggi))
                    ' Il file letto ha intestazioni e cortesie vuote (non si leggono): la stampante riparte com'era.
                    FermaStampante()
                    AvviaStampante("new")
